@@ -1,0 +1,56 @@
+Partial Class SymbolLibraryUI
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents tsmAddNewFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmRenameFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmDeleteFolder As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuSymbols As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmAddNewSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmBuildNewSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmEditSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmEditSymbolProperties As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsmDeleteSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuLinkedModels As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents tsmLinkExistingModel As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmCreateNewModelLink As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsmDeleteLink As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsmEditComponentType As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsmMoveUp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmMoveDown As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblResultStatus As System.Windows.Forms.Label
+    Friend WithEvents ImportModelDataLinkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportModelDataLinkToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents butManageLibrary As System.Windows.Forms.Button
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents PanelManageSymbolNote As System.Windows.Forms.Panel
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents lblVersionSupportNote As System.Windows.Forms.Label
+    Friend WithEvents AddVisioSymbolToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmCopyAllLink As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsmPaste As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitContainerSearchOptions As System.Windows.Forms.SplitContainer
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TxtModelCode As System.Windows.Forms.TextBox
+    Friend WithEvents cmbComponentType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents btnSearch As System.Windows.Forms.Button
+    Friend WithEvents btnClear As System.Windows.Forms.Button
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents MonthCalendar1 As System.Windows.Forms.MonthCalendar
+    Friend WithEvents txtDate As System.Windows.Forms.TextBox
+    Friend WithEvents btnSelectDate As System.Windows.Forms.Button
+    Friend WithEvents ExColButtonDisplayProp As System.Windows.Forms.Button
+    Friend WithEvents butCloseCalender As System.Windows.Forms.Button
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents txtModelDescription As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents tsmImportSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbImportSymbol As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tsbMoveUp As System.Windows.Forms.ToolStripButton
+End Class
