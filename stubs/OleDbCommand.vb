@@ -17,21 +17,23 @@ Public Class OleDbCommand
         Me.Transaction = transaction
     End Sub
 
-    Friend Function ToSqlite() As SqliteCommand
-        Dim Cmd As New SqliteCommand(CommandText, Connection.Inner)
-        If Transaction IsNot Nothing Then Cmd.Transaction = Transaction.Inner
-        For Each P As OleDbParameter In Parameters
-            Cmd.Parameters.Add(New SqliteParameter() With {.Value = P.Value})
-        Next
-        Return Cmd
+    ' Runs the work on a SQLite command made from this one, and frees its statement after.
+    Friend Function Run(Of T)(ByVal work As Func(Of SqliteCommand, T)) As T
+        Using Cmd As New SqliteCommand(CommandText, Connection.Inner)
+            If Transaction IsNot Nothing Then Cmd.Transaction = Transaction.Inner
+            For Each P As OleDbParameter In Parameters
+                Cmd.Parameters.Add(New SqliteParameter() With {.Value = P.Value})
+            Next
+            Return OleDbException.Wrap(Function() work(Cmd))
+        End Using
     End Function
 
     Public Function ExecuteNonQuery() As Integer
-        Return OleDbException.Wrap(Function() ToSqlite().ExecuteNonQuery())
+        Return Run(Function(c) c.ExecuteNonQuery())
     End Function
 
     Public Function ExecuteScalar() As Object
-        Return OleDbException.Wrap(Function() ToSqlite().ExecuteScalar())
+        Return Run(Function(c) c.ExecuteScalar())
     End Function
 
     ' The rows are read at once, so no SQLite statement stays open and locks the file (callers need not close it).

@@ -12,11 +12,11 @@ Public Class OleDbDataAdapter
     End Sub
 
     Public Function Fill(ByVal dataTable As DataTable) As Integer
-        Return OleDbException.Wrap(Function() New SqliteDataAdapter(SelectCommand.ToSqlite()).Fill(dataTable))
+        Return SelectCommand.Run(Function(c) New SqliteDataAdapter(c).Fill(dataTable))
     End Function
 
     Public Function Fill(ByVal dataSet As DataSet, Optional ByVal srcTable As String = "Table") As Integer
-        Return OleDbException.Wrap(Function() New SqliteDataAdapter(SelectCommand.ToSqlite()).Fill(dataSet, srcTable))
+        Return SelectCommand.Run(Function(c) New SqliteDataAdapter(c).Fill(dataSet, srcTable))
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
