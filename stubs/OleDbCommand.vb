@@ -5,7 +5,6 @@ Public Class OleDbCommand
     Public Property CommandText As String
     Public Property Connection As OleDbConnection
     Public Property Transaction As OleDbTransaction
-    Public Property CommandType As CommandType = CommandType.Text
     Public ReadOnly Property Parameters As New OleDbParameterCollection
 
     Public Sub New()
