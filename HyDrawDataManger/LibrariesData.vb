@@ -59,27 +59,25 @@ Public Class LibrariesData
     End Function
 
     ''' <summary>
-    ''' Deletes a folder and its symbols (not its subfolders). The symbols' files under
-    ''' LibraryPath (the library's Symbols folder) go too, unless the library has a parent
-    ''' library, whose files it shares.
+    ''' Deletes a folder and its symbols (not its subfolders), with the symbols' model links in
+    ''' the library LibraryName. Their files under LibraryPath (the library's Symbols folder) go
+    ''' too, unless the library has a parent library, whose files it shares.
     ''' </summary>
     Public Function DeleteFolderAndSymbol(ByVal FolderID As Integer, ByVal LibraryPath As String, ByVal LibraryName As String) As Boolean
-        If Not HasParentLibrary(LibraryName) Then
-            Dim oSymbols As DataTable = GetSymbolListForNodeID(FolderID)
-            For Each oRow As DataRow In oSymbols.Rows
+        Dim oLibraries As New CLibraryList
+        Dim oComponentData As New ComponentData
+        For Each oRow As DataRow In GetSymbolListForNodeID(FolderID).Rows
+            oComponentData.DeleteModelCodeSymbolLink(oRow("DrawingName").ToString, oLibraries.GetLibraryIDByName(LibraryName))
+            If oLibraries.BasLibraryIDByInternalName(LibraryName) = 0 Then
                 For Each Extension As String In {"gif", "dwg", "vss"}
                     Dim FileName As String = SymbolFilePath(LibraryPath, oRow("Path").ToString, oRow("DrawingName").ToString, Extension)
                     If File.Exists(FileName) Then File.Delete(FileName)
                 Next
-            Next
-        End If
+            End If
+        Next
+        oComponentData.Dispose()
         Return TransactedCommandExicuteNonQuery("Delete From Symbols Where MenuID=?", FolderID) And
                TransactedCommandExicuteNonQuery("Delete From MenuItems Where MenuID=?", FolderID)
-    End Function
-
-    Private Function HasParentLibrary(ByVal LibraryName As String) As Boolean
-        Dim oLibraries As New CLibraryList
-        Return oLibraries.BasLibraryIDByInternalName(LibraryName) > 0
     End Function
 
     ''' <summary>Deletes the folders that hold no symbols and no folders, until none is left.</summary>

@@ -71,8 +71,14 @@ Public Class HyDrawDataMangerTest
             Dim Gif As String = LibrariesData.SymbolFilePath(SymbolsFolder, "Hyd", "S1", "gif")
             Directory.CreateDirectory(Path.GetDirectoryName(Gif.Replace("\"c, "/"c)))
             File.WriteAllText(Gif, "")
+            Dim oGen As New HyDrawGenData
+            oGen.AddLibrary("Lib", "Lib.mdb", "Lib", 1, 0, 0)
+            Dim oComp As New ComponentData
+            oComp.LinkComponentToSymbol("S1", oComp.AddNewModel(0, "P-10", "", ""), 1)
             Assert.True(oLib.DeleteFolderAndSymbol(B, SymbolsFolder, "Lib"))
             Assert.False(File.Exists(Gif))
+            Assert.Equal(0, oComp.GetModelDataLinkedToSymbol("S1", 1).Rows.Count)
+            oComp.Dispose() : oGen.Dispose()
             Assert.Equal(0, oLib.GetCountByDrawingName("S1"))
             Assert.Equal(1, oLib.GetCountByDrawingName("S2"))
             ' A (empty, in C) is unused; C is once its symbol S2 goes.
