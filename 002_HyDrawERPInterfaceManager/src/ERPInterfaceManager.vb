@@ -242,7 +242,7 @@ Public Class ERPInterfaceManager
 
                 End If
                 For Each header As String In strArrayColumnHeaders
-                    If header IsNot Nothing And header.Trim() <> "" Then
+                    If header IsNot Nothing AndAlso header.Trim() <> "" Then
                         ' A header containing a space stops the listing. Headers already added
                         ' stay in the list and the rest are dropped.
                         If header.Contains(" ") Then
@@ -375,6 +375,7 @@ Public Class ERPInterfaceManager
             objStreamWriter = Nothing
         Catch ex As Exception
             MsgBox(oResmanager.GetString("ErrorMsg") & "! " & ex.Message)
+            oXMLFilepath = String.Empty
         End Try
     End Sub
 
@@ -419,11 +420,11 @@ Public Class ERPInterfaceManager
 
     ''' <summary>
     ''' Puts the fixed configuration file name in the spreadsheet's folder. For example,
-    ''' D:\Lists\parts.xlsx becomes D:\Lists\UpdateFromExcelConfiguration.xml. Only a backslash is
-    ''' treated as a separator.
+    ''' D:\Lists\parts.xlsx becomes D:\Lists\UpdateFromExcelConfiguration.xml. A backslash or a
+    ''' slash is a separator.
     ''' </summary>
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
-        Dim strExcel() As String = ExcelPath.Split("\")
+        Dim strExcel() As String = ExcelPath.Split("\"c, "/"c)
         Dim strExcelName As String = strExcel(strExcel.Length - 1)
         Dim strXMLPath As String = ExcelPath.Replace(strExcelName, "UpdateFromExcelConfiguration.xml")
         Return strXMLPath
@@ -502,6 +503,7 @@ Public Class ERPInterfaceManager
 
         Dim oXMLFilepath As String = String.Empty
         SaveConfigFile(oPropertiesList, oXMLFilepath, resMngr)
+        If oXMLFilepath = String.Empty Then Exit Sub
         MsgBox(resMngr.GetString("XmlSuccessfullySavedIn") & " " & oXMLFilepath, MsgBoxStyle.OkOnly, Me.Text)
         resMngr = Nothing
         Me.Close()
