@@ -18,7 +18,7 @@ Public Class FProperties
 
     Private Sub FProperties_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Using oComponentData As New HyDrawDataManger.ComponentData("", Nothing, 0)
-            LstProperties.DataSource = oComponentData.GetPropertyDefinitions()
+            LstProperties.DataSource = oComponentData.GetProperties()
         End Using
         LstProperties.DisplayMember = "DisplayName"
         LstProperties.ValueMember = "InternalName"

@@ -12,6 +12,9 @@ Public Class ERPInterfaceManagerTest
     Private oOnDialog As Action(Of Form)
 
     Public Sub New()
+        HyDrawLibraryManager_Utility.My.MySettings.Default.DataPath = sFolder
+        HyDrawDataMangerTest.CreateDatabase("ComponentData.sql", Path.Combine(sFolder, "ComponentData.mdb"))
+        Process.Start(New ProcessStartInfo("sqlite3", $"""{sFolder}/ComponentData.mdb"" ""INSERT INTO Properties (InternalName, DisplayName) VALUES ('PartNo', 'Part number'), ('Price', 'Price'), ('Maker', 'Manufacturer')""") With {.UseShellExecute = False}).WaitForExit()
         MakeWorkbook(sWorkbook, "Parts|PartNo,,Price,Unknown;P1,,10,x", "Other|Code,Part Name,Later;C1,N1,L1")
     End Sub
 
