@@ -57,7 +57,7 @@ Public Class ERPInterfaceManagerTest
         End Using
     End Sub
 
-    ''' <summary>What Sub Main does, with the last workbook set in the settings.</summary>
+    ''' <summary>What Sub Main does, with the last workbook set in the settings, without its message loop.</summary>
     Private Function Start(sLastWorkbook As String) As HyDraw_ERP_Interface_Manager.ERPInterfaceManager
         HyDraw_ERP_Interface_Manager.My.MySettings.Default.ExcelPath = sLastWorkbook
         Dim oForm As New HyDraw_ERP_Interface_Manager.ERPInterfaceManager()
@@ -86,10 +86,16 @@ Public Class ERPInterfaceManagerTest
 
     <Fact>
     Public Sub StartReopensTheLastWorkbook()
-        Dim oForm = Start(sWorkbook)
-        Assert.Equal("Parts,Other", Items(oForm.CmbExcelSheet.Items))
-        Assert.Equal("Parts", oForm.CmbExcelSheet.Text)
-        oForm.Close()
+        HyDraw_ERP_Interface_Manager.My.MySettings.Default.ExcelPath = sWorkbook
+        Dim sSheets As String = Nothing
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm In Application.OpenForms.OfType(Of HyDraw_ERP_Interface_Manager.ERPInterfaceManager).ToList()
+                                        sSheets = Items(oForm.CmbExcelSheet.Items) & "|" & oForm.CmbExcelSheet.Text
+                                        oForm.Close()
+                                    Next
+                                End Sub
+        HyDraw_ERP_Interface_Manager.MERPInterfaceManager.Main()
+        Assert.Equal("Parts,Other|Parts", sSheets)
     End Sub
 
     <Fact>
