@@ -550,7 +550,7 @@ Partial Public Class Editproperties
 
     End Sub
 
-    Private Sub PropGrid_PropertyValueChanged(ByVal s As Object, ByVal e As PropertyValueChangedEventArgs) Handles propgrid.PropertyValueChanged
+    Private Sub PropGrid_PropertyValueChanged(ByVal s As Object, ByVal e As System.Windows.Forms.PropertyValueChangedEventArgs) Handles propgrid.PropertyValueChanged
 
         ' Redraws the grid so other rows that depend on the changed value show their new values.
         propgrid.Refresh()

@@ -1,0 +1,6 @@
+''' <summary>
+''' The model data of an item: the values its library model gives it.
+''' </summary>
+Public Class ModelData
+    Inherits Properties
+End Class

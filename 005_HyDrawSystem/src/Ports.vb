@@ -1,0 +1,150 @@
+Imports System.ComponentModel
+
+''' <summary>
+''' Holds the drawing's ports in the order they are added, forwards each port's change events under
+''' its own events, and gives the property grid one entry per port.
+''' </summary>
+Public Class Ports
+    Inherits System.Collections.CollectionBase
+    Implements ICustomTypeDescriptor
+    Private oResManager As New VestLocalization.ResManager
+    Public Event ItemIDChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
+    Public Event BalloonTypeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
+    Public Event SymbolTypeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
+    Public Event DesignDataValeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
+    Public Event ModelDataValeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
+    Public Event DisplayStateChanged(ByVal sender As Object, ByVal e As ObjectDiaplayStateChangedEventArgs)
+    Public Event AccesryItemIDChanged(ByVal sender As Object, ByVal e As ObjectAccesryChangedEventArgs)
+    Public Event AccesryModelDataChanged(ByVal sender As Object, ByVal e As ObjectAccesryChangedEventArgs)
+
+    Public Sub Add(ByVal Item As Port)
+        AddHandler Item.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
+        AddHandler Item.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
+        AddHandler Item.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
+        AddHandler Item.DisplayStateChanged, AddressOf HandleDisplayStateChanged
+        AddHandler Item.ItemIDChanged, AddressOf HandleItemIDChanged
+        AddHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
+        AddHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
+        AddHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
+        List.Add(Item)
+    End Sub
+
+    Default Public ReadOnly Property Item(ByVal index As Integer) As Port
+        Get
+            Return CType(List(index), Port)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Returns the first port whose Symbol.ShapeID equals SymbolNameID, or Nothing.
+    ''' </summary>
+    Public ReadOnly Property ItembyNameID(ByVal SymbolNameID As String) As Port
+        Get
+            For Each oPort As Port In List
+                If oPort.Symbol.ShapeID = SymbolNameID Then Return oPort
+            Next
+            Return Nothing
+        End Get
+    End Property
+
+    Public Sub RemoveItembyNameID(ByVal SymbolNameID As String)
+        Dim oPort As Port = ItembyNameID(SymbolNameID)
+        If oPort IsNot Nothing Then List.Remove(oPort)
+    End Sub
+
+    Private Sub HandleBalloonTypeChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
+        RaiseEvent BalloonTypeChanged(Me, ObjectArgs(sender, e))
+    End Sub
+    Private Sub HandleSymbolTypeChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
+        RaiseEvent SymbolTypeChanged(Me, ObjectArgs(sender, e))
+    End Sub
+    Private Sub HandleItemIDChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
+        RaiseEvent ItemIDChanged(Me, ObjectArgs(sender, e))
+    End Sub
+    Private Sub HandleDesignDataValeChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
+        RaiseEvent DesignDataValeChanged(Me, ObjectArgs(sender, e))
+    End Sub
+    Private Sub HandleModelDataValueChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
+        RaiseEvent ModelDataValeChanged(Me, ObjectArgs(sender, e))
+    End Sub
+    ''' <summary>
+    ''' Wraps a port's event: the port goes in ObjectChanged and the collection becomes the sender.
+    ''' </summary>
+    Private Function ObjectArgs(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs) As ObjectPropertyChangedEventArgs
+        Dim ea As New ObjectPropertyChangedEventArgs()
+        ea.ObjectChanged = sender
+        ea.PropertyChanged = e.PropertyChanged
+        ea.OldValue = e.OldValue
+        Return ea
+    End Function
+
+    Private Sub HandleDisplayStateChanged(ByVal sender As Object, ByVal e As DiaplayStateChangedEventArgs)
+        Dim ea As New ObjectDiaplayStateChangedEventArgs()
+        ea.ObjectChanged = sender
+        ea.PropertyChanged = e.PropertyChanged
+        ea.OldValue = e.OldValue
+        RaiseEvent DisplayStateChanged(Me, ea)
+    End Sub
+
+    Private Sub HandleAccessoriesItemIDChanged(ByVal sender As Object, ByVal e As AccesryPropertyChangedEventArgs)
+        RaiseEvent AccesryItemIDChanged(Me, AccessoryArgs(sender, e))
+    End Sub
+    Private Sub HandleAccessoriesMdoelDataValueChanged(ByVal sender As Object, ByVal e As AccesryPropertyChangedEventArgs)
+        RaiseEvent AccesryModelDataChanged(Me, AccessoryArgs(sender, e))
+    End Sub
+    Private Function AccessoryArgs(ByVal sender As Object, ByVal e As AccesryPropertyChangedEventArgs) As ObjectAccesryChangedEventArgs
+        Dim ea As New ObjectAccesryChangedEventArgs()
+        ea.ObjectChanged = sender
+        ea.PropertyChanged = e.PropertyChanged
+        ea.AccessryChanged = e.AccessryChanged
+        ea.OldValue = e.OldValue
+        Return ea
+    End Function
+
+    Private Function GetClassName() As String Implements ICustomTypeDescriptor.GetClassName
+        Return TypeDescriptor.GetClassName(Me, True)
+    End Function
+    Private Function GetAttributes() As AttributeCollection Implements ICustomTypeDescriptor.GetAttributes
+        Return TypeDescriptor.GetAttributes(Me, True)
+    End Function
+    Private Function GetComponentName() As String Implements ICustomTypeDescriptor.GetComponentName
+        Return TypeDescriptor.GetComponentName(Me, True)
+    End Function
+    Private Function GetConverter() As TypeConverter Implements ICustomTypeDescriptor.GetConverter
+        Return TypeDescriptor.GetConverter(Me, True)
+    End Function
+    Private Function GetDefaultEvent() As EventDescriptor Implements ICustomTypeDescriptor.GetDefaultEvent
+        Return TypeDescriptor.GetDefaultEvent(Me, True)
+    End Function
+    Private Function GetDefaultProperty() As PropertyDescriptor Implements ICustomTypeDescriptor.GetDefaultProperty
+        Return TypeDescriptor.GetDefaultProperty(Me, True)
+    End Function
+    Private Function GetEditor(ByVal editorBaseType As Type) As Object Implements ICustomTypeDescriptor.GetEditor
+        Return TypeDescriptor.GetEditor(Me, editorBaseType, True)
+    End Function
+    Private Function GetEvents(ByVal attributes() As Attribute) As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
+        Return TypeDescriptor.GetEvents(Me, attributes, True)
+    End Function
+    Private Function GetEvents() As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
+        Return TypeDescriptor.GetEvents(Me, True)
+    End Function
+    Private Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object Implements ICustomTypeDescriptor.GetPropertyOwner
+        Return Me
+    End Function
+    ''' <summary>
+    ''' One descriptor per port, as Components builds them. The attributes filter is ignored.
+    ''' </summary>
+    Private Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+        Dim pds As New PropertyDescriptorCollection(Nothing)
+        For i As Integer = 0 To List.Count - 1
+            Dim attrs() As Attribute = {New DescriptionAttribute(oResManager.GetString("EditPortProperties")),
+                New EditorAttribute(GetType(BlockEditorButtons).AssemblyQualifiedName, GetType(System.Drawing.Design.UITypeEditor)),
+                New TypeConverterAttribute(GetType(PortConverter))}
+            pds.Add(New PortDescriptor(List.Item(i), i, attrs))
+        Next i
+        Return pds
+    End Function
+    Private Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
+        Return GetProperties(New Attribute(0) {})
+    End Function
+End Class
