@@ -327,7 +327,6 @@ Friend Class AccessoryDescriptor
     Public Overrides Sub SetValue(ByVal component As Object, ByVal value As Object)
         If (value Is Nothing) Then Return
 
-        SetValue(component, value)
     End Sub
 End Class
 

@@ -115,14 +115,14 @@ Public Class Port
         End If
 
         'add linked data  property
-        If PropLinkedData.LinkedDocuments IsNot Nothing Or PropLinkedData.LinkedDocuments IsNot Nothing Then
-            ReDim attrs(0)
+        If PropLinkedData.LinkedDocuments IsNot Nothing Or PropLinkedData.LinkedGeometries IsNot Nothing Then
+            ReDim attrs(1)
             'let the control use .net IDE standard collection editor to edit the collection
             attrs(0) = New EditorAttribute(GetType(BlockEditorButtons).AssemblyQualifiedName, GetType(System.Drawing.Design.UITypeEditor))
             'let the control use special designtime type converter for Collections
-            attrs(0) = New System.ComponentModel.TypeConverterAttribute(GetType(AccessoriesColConverter))
-            ' Reached only when the port has linked documents; otherwise the grid shows no
-            ' linked data row.
+            attrs(1) = New System.ComponentModel.TypeConverterAttribute(GetType(LinkedDataConverter))
+            ' Reached only when the port has linked documents or CAD models; otherwise the grid
+            ' shows no linked data row.
             oDescp = New LinkedDataDescriptor(PropLinkedData, attrs)
             oDescpColl.Add(oDescp)
         End If

@@ -273,7 +273,7 @@ Module PublicModule
                 ' hit keeps the longest numeric suffix.
                 If IsNumeric(TextToSplit.Substring(iCount, TextToSplit.Length - iCount)) Then
                     SecondPart = TextToSplit.Substring(iCount, TextToSplit.Length - iCount)
-                    FirstPart = TextToSplit.Substring(0, TextToSplit.Length - iCount)
+                    FirstPart = TextToSplit.Substring(0, iCount)
                     Exit Sub
                 End If
             Next
