@@ -400,9 +400,9 @@ Partial Public Class Editproperties
             AddHandler obj.MouseClick, AddressOf OnChildControlMouseDown
         Next
 
-        ' Depends on the PropertyGrid's internal child order. The same index 2 is used in
-        ' SetPropertyGridColumnWidth.
-        AddHandler propgrid.Controls.Item(2).Controls.Item(1).KeyDown, AddressOf OnChildControlKeyDown
+        ' Under Mono the view is not a direct child of the grid, so it gets its own handler.
+        If m_PropertyGridView.Parent IsNot propgrid Then AddHandler m_PropertyGridView.MouseClick, AddressOf OnChildControlMouseDown
+        AddHandler m_PropertyGridViewEdit.KeyDown, AddressOf OnChildControlKeyDown
 
     End Sub
 
@@ -491,14 +491,15 @@ Partial Public Class Editproperties
         propgrid.ToolbarVisible = False
         Me.PropSplContainer.Panel2.Controls.Add(propgrid)
 
-        For Each ctrl As Control In propgrid.Controls
-            ' The grid's inner view and edit box are found by type name. If either is not found,
+        For Each ctrl As Control In AllControls(propgrid)
+            ' The grid's inner view and edit box are found by type name, at any depth: Mono nests
+            ' the view one level deeper and names its edit box PGTextBox. If either is not found,
             ' the field stays Nothing, and the cut, copy, paste and delete methods then cannot
             ' run.
             If ctrl.GetType().Name.ToUpper(resManager.GetEnCurrentCulture()) = "PROPERTYGRIDVIEW" Then
                 m_PropertyGridView = ctrl
-                For Each ctrl2 As Control In ctrl.Controls
-                    If ctrl2.GetType().Name.ToUpper(resManager.GetEnCurrentCulture()) = "GRIDVIEWEDIT" Then
+                For Each ctrl2 As Control In AllControls(ctrl)
+                    If ctrl2.GetType().Name.ToUpper(resManager.GetEnCurrentCulture()) = "GRIDVIEWEDIT" OrElse ctrl2.GetType().Name = "PGTextBox" Then
                         m_PropertyGridViewEdit = ctrl2
                         Exit For
                     End If
@@ -603,11 +604,24 @@ Partial Public Class Editproperties
         RaiseEvent SaveButtonClick(Me, e, propgrid.SelectedGridItem.Value)
     End Sub
     Public Sub SetPropertyGridColumnWidth(ByVal width As Integer)
-        Dim svGridView As Control = propgrid.Controls(2)
-        ' Calls a non-public method of the grid's view through reflection; width is in pixels. If
-        ' the method is not found, Invoke on Nothing throws, and RunMethod rethrows it.
+        Dim svGridView As Control = AllControls(propgrid).Find(Function(c) c.GetType().Name = "PropertyGridView")
+        ' Calls a non-public method of the grid's view through reflection; width is in pixels.
+        ' Mono's view has no such method and takes the splitter as a share of its width instead.
+        Dim oSplitter As PropertyInfo = svGridView.GetType().GetProperty("SplitterPercent", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If oSplitter IsNot Nothing Then oSplitter.SetValue(svGridView, width / svGridView.Width) : Exit Sub
         RunInstanceMethod(svGridView.GetType(), "MoveSplitterTo", svGridView, New Object() {width})
     End Sub
+    ''' <summary>
+    ''' The control's children and all their descendants, each parent before its children.
+    ''' </summary>
+    Private Shared Function AllControls(ByVal oParent As Control) As List(Of Control)
+        Dim oControls As New List(Of Control)
+        For Each oChild As Control In oParent.Controls
+            oControls.Add(oChild)
+            oControls.AddRange(AllControls(oChild))
+        Next
+        Return oControls
+    End Function
     Private Shared Function RunInstanceMethod(ByVal t As Type, ByVal strMethod As String, ByVal objInstance As Object, ByVal aobjParams() As Object) As Object
         Dim eFlags As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
         Return RunMethod(t, strMethod, objInstance, aobjParams, eFlags)
@@ -628,7 +642,7 @@ Partial Public Class Editproperties
         RaiseEvent NewButtonClick(Me, e)
     End Sub
 
-    Private Sub DeleteButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NoteButton.Click, DeleteButton.Click
+    Private Sub DeleteButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles DeleteButton.Click
         RaiseEvent DeleteButtonClick(Me, e, propgrid.SelectedGridItem.Value)
     End Sub
 
