@@ -1,13 +1,9 @@
-Imports System.ComponentModel
-
 ''' <summary>
-''' Holds the drawing's ports in the order they are added, forwards each port's change events under
-''' its own events, and gives the property grid one entry per port.
+''' Holds the drawing's ports in the order they are added and forwards each port's change events
+''' under its own events.
 ''' </summary>
 Public Class Ports
     Inherits System.Collections.CollectionBase
-    Implements ICustomTypeDescriptor
-    Private oResManager As New VestLocalization.ResManager
     Public Event ItemIDChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
     Public Event BalloonTypeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
     Public Event SymbolTypeChanged(ByVal sender As Object, ByVal e As ObjectPropertyChangedEventArgs)
@@ -99,52 +95,5 @@ Public Class Ports
         ea.AccessryChanged = e.AccessryChanged
         ea.OldValue = e.OldValue
         Return ea
-    End Function
-
-    Private Function GetClassName() As String Implements ICustomTypeDescriptor.GetClassName
-        Return TypeDescriptor.GetClassName(Me, True)
-    End Function
-    Private Function GetAttributes() As AttributeCollection Implements ICustomTypeDescriptor.GetAttributes
-        Return TypeDescriptor.GetAttributes(Me, True)
-    End Function
-    Private Function GetComponentName() As String Implements ICustomTypeDescriptor.GetComponentName
-        Return TypeDescriptor.GetComponentName(Me, True)
-    End Function
-    Private Function GetConverter() As TypeConverter Implements ICustomTypeDescriptor.GetConverter
-        Return TypeDescriptor.GetConverter(Me, True)
-    End Function
-    Private Function GetDefaultEvent() As EventDescriptor Implements ICustomTypeDescriptor.GetDefaultEvent
-        Return TypeDescriptor.GetDefaultEvent(Me, True)
-    End Function
-    Private Function GetDefaultProperty() As PropertyDescriptor Implements ICustomTypeDescriptor.GetDefaultProperty
-        Return TypeDescriptor.GetDefaultProperty(Me, True)
-    End Function
-    Private Function GetEditor(ByVal editorBaseType As Type) As Object Implements ICustomTypeDescriptor.GetEditor
-        Return TypeDescriptor.GetEditor(Me, editorBaseType, True)
-    End Function
-    Private Function GetEvents(ByVal attributes() As Attribute) As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-        Return TypeDescriptor.GetEvents(Me, attributes, True)
-    End Function
-    Private Function GetEvents() As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-        Return TypeDescriptor.GetEvents(Me, True)
-    End Function
-    Private Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object Implements ICustomTypeDescriptor.GetPropertyOwner
-        Return Me
-    End Function
-    ''' <summary>
-    ''' One descriptor per port, as Components builds them. The attributes filter is ignored.
-    ''' </summary>
-    Private Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-        Dim pds As New PropertyDescriptorCollection(Nothing)
-        For i As Integer = 0 To List.Count - 1
-            Dim attrs() As Attribute = {New DescriptionAttribute(oResManager.GetString("EditPortProperties")),
-                New EditorAttribute(GetType(BlockEditorButtons).AssemblyQualifiedName, GetType(System.Drawing.Design.UITypeEditor)),
-                New TypeConverterAttribute(GetType(PortConverter))}
-            pds.Add(New PortDescriptor(List.Item(i), i, attrs))
-        Next i
-        Return pds
-    End Function
-    Private Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-        Return GetProperties(New Attribute(0) {})
     End Function
 End Class
