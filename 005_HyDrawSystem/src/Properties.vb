@@ -67,10 +67,9 @@ Public Class Properties
             Return Nothing
         End Get
         Set(ByVal Value As PropertySpec)
-            ' Stored names are uppercased but the key is compared as given, so a match needs
-            ' the key in upper case. Every matching entry is replaced, not just the first.
+            ' Every matching entry is replaced, not just the first.
             For i As Integer = 0 To List.Count - 1
-                If List.Item(i).InternalName.ToUpperInvariant() = InternalName Then
+                If List.Item(i).InternalName.ToUpperInvariant() = InternalName.ToUpperInvariant() Then
                     AddHandler Value.ValueChanged, AddressOf HandleValueChanged
                     AddHandler Value.EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
                     List.Item(i) = Value

@@ -73,7 +73,9 @@ Public Class HyDSystemTest
         oPort.DesignData.AddProperty(New HyDrawSystem.PropertySpec("Flow", "Flow"))
         oPort.DesignData("flow").Value = "5"
         oComp.ModelData.AddProperty(New HyDrawSystem.PropertySpec("ModelCode", "Model code"))
-        oComp.ModelData("ModelCode").Value = "M1"
+        Dim oModelCode As New HyDrawSystem.PropertySpec("ModelCode", "Model code")
+        oComp.ModelData("ModelCode") = oModelCode
+        oModelCode.Value = "M1"
         oComp.Symbol.DisplayProperties.Add("Tag", "Tag", HyDrawSystem.DisplayState.Show)
         oComp.Symbol.DisplayProperties(0).Visible = HyDrawSystem.DisplayState.Hide
         oItemAccessory.ItemID.Value = "A1"
