@@ -41,6 +41,11 @@ Public Class EditModelProperties
         End Get
     End Property
 
+    Public Sub New()
+        InitializeComponent()
+        Editproperties1.Caption = oResManager.GetString("ModelData")
+    End Sub
+
     Public Sub Clear()
         mProperties = Nothing
         Editproperties1.SelectedObject = Nothing

@@ -32,7 +32,9 @@ Public Class ImportSymbol
     Private Sub ImportSymbol_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim oLibraries As New CLibraryList
         Dim oLibData As New LibrariesData(oLibraries.GetDatatPathByLibraryID(oLibraries.GetLibraryIDByName(mvarParentLibraryName)))
-        Dim oSymbols As DataTable = oLibData.GetAllSymbols()
+        ' Without a parent library there is no file to open, and so nothing to offer.
+        Dim oSymbols As DataTable = Nothing
+        If oLibData.oConn.State <> ConnectionState.Closed Then oSymbols = oLibData.GetAllSymbols()
         oLibData.Dispose()
         If oSymbols Is Nothing Then Exit Sub
         For Each oRow As DataRow In oSymbols.Rows

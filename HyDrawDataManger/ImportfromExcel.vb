@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Creates models of a component type from a sheet of an Excel workbook: its first row names
-''' the columns (ModelCode, Description, Manufacturer and the properties, by internal or display
-''' name), each further row with a new model code gives one model.
+''' the columns (ModelCode, Description, Manufacturer and the internal names of the properties),
+''' each further row with a model code not yet in the database gives one model.
 ''' </summary>
 Public Class ImportfromExcel
 
@@ -61,12 +61,8 @@ Public Class ImportfromExcel
         Dim oValues(,) As Object = oXLSWorkBook.Worksheets.Item(ComboSheet.Text).UsedRange.Value
         Dim oCompData As New ComponentData("", Nothing, 0)
         Dim oColumns As New Dictionary(Of Integer, String)
-        Dim oProperties As DataTable = oCompData.GetProperties(mvarComponentTypeID)
         For c As Integer = 1 To oValues.GetLength(1)
             Dim sHeader As String = ("" & oValues(1, c)).Trim
-            For Each oRow As DataRow In oProperties.Rows
-                If String.Equals(sHeader, oRow("DisplayName").ToString, StringComparison.OrdinalIgnoreCase) Then sHeader = oRow("InternalName").ToString
-            Next
             If sHeader <> String.Empty Then oColumns(c) = sHeader
         Next
         For r As Integer = 2 To oValues.GetLength(0)

@@ -199,9 +199,11 @@ Public Class FormsTest
         Assert.True(oEdit.IsAnyChange)
         Assert.True(oEdit.SaveModel(ModelCodeID, False))
         Assert.False(oEdit.IsAnyChange)
-        ' A code that another model has is refused.
-        oModel("ModelCode").Value = "V-2"
-        Assert.False(oEdit.SaveModel(ModelCodeID, False))
+        ' An empty code, or one that another model has, is refused.
+        For Each ModelCode As String In {"", "V-2"}
+            oModel("ModelCode").Value = ModelCode
+            Assert.False(oEdit.SaveModel(ModelCodeID, False))
+        Next
         oModel("ModelCode").Value = "V-3"
         Dim NewModelID As Integer
         Assert.True(oEdit.SaveAsNewModel(NewModelID))
@@ -217,14 +219,17 @@ Public Class FormsTest
     End Sub
 
     <Fact>
-    Public Sub ModelsAreCreatedFromTheRowsOfAnExcelSheet()
+    Public Sub ModelsAreCreatedFromTheRowsOfAnExcelSheetWithNewCodes()
+        Using oComp As New ComponentData("", Nothing, 0)
+            oComp.AddNewModel(Valve, "V-100", "Old", "")
+        End Using
         Dim oImport As ImportfromExcel = Shown(New ImportfromExcel(1, "Valve", True, True))
         Find(Of TextBox)(oImport, "TextBoxExcelPath").Text = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "stubs", "Models.xlsx")
         Assert.Equal(2, Find(Of ComboBox)(oImport, "ComboSheet").Items.Count)
         Assert.Equal(DialogResult.OK, ClickOK(oImport))
         Using oComp As New ComponentData("", Nothing, 0)
-            Assert.Equal({oComp.getModelCodeIDbyModelCode("V-100"), oComp.getModelCodeIDbyModelCode("V-200")}, oImport.NewModelCodeIDArray())
-            Assert.Equal("Ball valve", oComp.GetModelsByComponentType(Valve).Rows(0)("Description"))
+            Assert.Equal({oComp.getModelCodeIDbyModelCode("V-200")}, oImport.NewModelCodeIDArray())
+            Assert.Equal({"V-100|Old", "V-200|"}, oComp.GetModelsByComponentType(Valve).Select().Select(Function(r) r("ModelCode") & "|" & r("Description")))
             Assert.Equal("2", oComp.GetModelPropertyValues("V-200").Select("InternalName='Weight'")(0)("PropertyValue"))
         End Using
     End Sub
