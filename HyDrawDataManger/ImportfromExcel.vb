@@ -10,7 +10,8 @@ Public Class ImportfromExcel
     Private oXLSWorkBook As Object
     Private mvarNewModelCodeIDs As New List(Of Integer)
 
-    Public Sub New(ByVal ApplicationID As Integer, ByVal ComponentType As String, ByVal bLinkToSymbol As Boolean, ByVal bShowMessage As Boolean)
+    ''' <remarks>The two flags are taken as the caller passes them (True, True); neither changes the import.</remarks>
+    Public Sub New(ByVal ApplicationID As Integer, ByVal ComponentType As String, ByVal Flag1 As Boolean, ByVal Flag2 As Boolean)
         InitializeComponent()
         oResManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         Dim oCompData As New ComponentData("", Nothing, 0)

@@ -7,7 +7,8 @@ Public Class SelectComponentType
     Private mvarApplicationID As Integer
 
     ''' <param name="ApplicationID">The application (symbol type) whose component types are listed.</param>
-    Public Sub New(ByVal ApplicationID As Integer, ByVal bShowAll As Boolean, ByVal bAllowNew As Boolean)
+    ''' <remarks>The two flags are taken as the caller passes them (False, False); neither changes the list.</remarks>
+    Public Sub New(ByVal ApplicationID As Integer, ByVal Flag1 As Boolean, ByVal Flag2 As Boolean)
         InitializeComponent()
         oResManager.UpdateFromResourceFile(Me.Controls, Me.Text)
         mvarApplicationID = ApplicationID

@@ -116,7 +116,7 @@ Public Class FormsTest
         Dim oSymbol As EditSymbolProperties = Shown(New EditSymbolProperties("S1", MineFile, 2, False))
         Dim oCombo As ComboBox = Find(Of ComboBox)(oSymbol, "ComboComponentType")
         Assert.Equal("Valve", oCombo.Text)
-        oCombo.SelectedValue = CLng(Pump)
+        oCombo.SelectedIndex = oCombo.FindStringExact("Pump")
         ClickOK(oSymbol)
         Dim oFolder As EditComponentType = Shown(New EditComponentType(7, MineFile, True))
         Assert.Equal("Edit sub system type", oFolder.Text)
