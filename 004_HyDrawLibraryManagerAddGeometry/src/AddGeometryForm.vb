@@ -4,7 +4,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports HyDrawLibraryManager_Utility
 Imports VestLocalization
-Imports System.Data.SqlClient
 Imports System.IO
 
 Public Class AddGeometryForm

@@ -12,7 +12,7 @@ Public Class GeometryData
     '-----------------------------------------
     Public oConn As OleDbConnection
     Private disposedValue As Boolean = False ' To detect redundant calls
-    Private oResManager As RenneRo.ResManager = New RenneRo.ResManager
+    Private oResManager As VestLocalization.ResManager = New VestLocalization.ResManager
     ''' <summary>
     ''' Shared, so the SQL database name recorded after a failed open carries over to every later
     ''' instance in the process.

@@ -165,4 +165,26 @@ Module MAddGeometry
 
 #End Region
 
+#Region "SQL library"
+
+    ''' <summary>
+    ''' Tells whether the database dbName exists on the SQL server SQLServerName, asking the
+    ''' server's master database; tells the user when it does not.
+    ''' </summary>
+    Public Function CheckDBExistence(ByVal dbName As String, ByVal userName As String, ByVal password As String) As Boolean
+        Try
+            Using oConn As New OleDbConnection("Provider=MSOLEDBSQL;Data Source=" & SQLServerName & ";Initial Catalog=master;User id=" & userName & ";Password=" & password & ";")
+                oConn.Open()
+                Dim oCmd As New OleDbCommand("Select Count(*) From sys.databases Where name = ?", oConn)
+                oCmd.Parameters.Add(New OleDbParameter("name", dbName))
+                If Convert.ToInt32(oCmd.ExecuteScalar()) > 0 Then Return True
+            End Using
+        Catch ex As Exception
+        End Try
+        MsgBox(dbName & " " & New VestLocalization.ResManager().GetString("DoesNotExist"), MsgBoxStyle.OkOnly, "HyDraw Data Manager")
+        Return False
+    End Function
+
+#End Region
+
 End Module

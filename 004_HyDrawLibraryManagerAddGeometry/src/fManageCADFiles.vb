@@ -5,7 +5,7 @@ Imports System.IO
 ''' </summary>
 ''' <remarks>This form is presented to the user on click of the toolbar button in the Library Manager
 ''' </remarks>
-Partial Class fManageCADFiles
+Public Partial Class fManageCADFiles
     Inherits System.Windows.Forms.Form
 
     Private Const RootFolderExp As String = "..." & "\"
@@ -379,7 +379,7 @@ Partial Class fManageCADFiles
             End If
             If row.Index <> iSelect Then
 
-                Dim myBtnWidth As Integer = DGVSearchResults.Columns("Openfile").Width
+                Dim myBtnWidth As Integer = DGVSearchResults.Columns("OpenFile").Width
 
                 ' Create a variable to store our cell style (so we can reset it if we want)
                 Dim c As New DataGridViewCellStyle
@@ -751,7 +751,7 @@ Partial Class fManageCADFiles
         ' If mouse over a column other than the Openfile column then dont show tool tips
         ' so the full text can be seen
         If DGVSearchResults.Rows.Count > 0 Then
-            Dim colOpenFile As DataGridViewColumn = DGVSearchResults.Columns("Openfile")
+            Dim colOpenFile As DataGridViewColumn = DGVSearchResults.Columns("OpenFile")
             If colOpenFile.Index = e.ColumnIndex Then
                 DGVSearchResults.ShowCellToolTips = colOpenFile.Index = 0
             Else
