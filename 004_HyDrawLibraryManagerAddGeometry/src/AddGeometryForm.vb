@@ -110,7 +110,7 @@ Public Class AddGeometryForm
                         Dim SubFolder As String = GeomFiles(0).DirectoryName
                         ' Keeps the path relative to the root. Example: root "C:\Lib", file folder
                         ' "C:\Lib\Pumps\Small" gives "Pumps\Small".
-                        SubFolder = SubFolder.Replace(txtFolderPath.Text & "\", String.Empty)
+                        SubFolder = SubFolder.Replace(txtFolderPath.Text & Path.DirectorySeparatorChar, String.Empty)
 
                         ' Existence is checked by file name alone, not by folder.
                         If dataGeometry.isGeometryExists(CadFileFullName) = False Then
@@ -547,8 +547,8 @@ Public Class AddGeometryForm
             Dim TreePoint As Point = New Point(bounds.Location.X - 1, bounds.Location.Y + 2)
             Dim NodeImage As Image = Nothing
 
-            ' Check if you are at the root node 
-            If e.Node.Bounds.X = "0" Then
+            ' A node that is not laid out (empty bounds) is not drawn
+            If e.Node.Bounds.IsEmpty Then
                 'do not do any thing
 
             Else
@@ -605,8 +605,8 @@ Public Class AddGeometryForm
 
             End If
         Else
-            ' A node whose Bounds.X is 0 gets neither icon nor text.
-            If e.Node.Bounds.X = "0" Then
+            ' A node that is not laid out (empty bounds) gets neither icon nor text.
+            If e.Node.Bounds.IsEmpty Then
                 Exit Sub
             End If
 
