@@ -110,7 +110,7 @@ Public Class AddGeometryForm
                         Dim SubFolder As String = GeomFiles(0).DirectoryName
                         ' Keeps the path relative to the root. Example: root "C:\Lib", file folder
                         ' "C:\Lib\Pumps\Small" gives "Pumps\Small".
-                        SubFolder = SubFolder.Replace(txtFolderPath.Text & Path.DirectorySeparatorChar, String.Empty)
+                        SubFolder = SubFolder.Replace(txtFolderPath.Text & Path.DirectorySeparatorChar, String.Empty).Replace(Path.DirectorySeparatorChar, "\"c)
 
                         ' Existence is checked by file name alone, not by folder.
                         If dataGeometry.isGeometryExists(CadFileFullName) = False Then

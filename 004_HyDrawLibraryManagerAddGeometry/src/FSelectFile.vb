@@ -86,7 +86,7 @@ Friend Class FSelectFile
             ' Node keys are full paths, so the initial subfolder is matched by its full path, e.g.
             ' root "C:\Lib" and "Pipes\Valves" give "C:\Lib\Pipes\Valves". The match is
             ' case-sensitive.
-            Dim nodename = rootFolder.FullName + "\" + SubFolderName
+            Dim nodename = (rootFolder.FullName + "\" + SubFolderName).Replace("\"c, Path.DirectorySeparatorChar)
             For Each Node As TreeNode In trvSubFolder.Nodes
                 ' Once SelectNode has found the match, SelectedNode is set and the remaining nodes
                 ' are skipped.
@@ -137,14 +137,14 @@ Friend Class FSelectFile
                 strSelectedSubFolder = String.Empty
             Else
                 ' E.g. root "C:\Lib" and "C:\Lib\Pipes" give "Pipes".
-                strSelectedSubFolder = FolderInfo.FullName.Replace(strRootFolder + "\", String.Empty)
+                strSelectedSubFolder = FolderInfo.FullName.Replace(strRootFolder + Path.DirectorySeparatorChar, String.Empty).Replace(Path.DirectorySeparatorChar, "\"c)
             End If
             Dim FileInfo As FileInfo
             ' The search spans all subfolders, so the file is found even when listed via "List
             ' files in subfolders". If several share the name, the last one found wins.
             For Each FileInfo In FolderInfo.GetFiles(strFileName, System.IO.SearchOption.AllDirectories)
                 ' E.g. folder "C:\Lib\Pipes" and file "C:\Lib\Pipes\Old\a.dwg" give "Old\a.dwg".
-                ostrFileName = FileInfo.FullName.Replace(FolderInfo.FullName + "\", String.Empty)
+                ostrFileName = FileInfo.FullName.Replace(FolderInfo.FullName + Path.DirectorySeparatorChar, String.Empty).Replace(Path.DirectorySeparatorChar, "\"c)
             Next
         End If
         Me.Close()

@@ -1,4 +1,5 @@
 ''' <summary>The jobs of the CAD-file catalogue (004), driven through its forms.</summary>
+<Collection("AddGeometry")>
 Public Class AddGeometryTest
 
     Private Function FolderOf(ByVal FileName As String) As Object
@@ -33,7 +34,7 @@ Public Class AddGeometryTest
             ' with subfolders; Pump1.ipt exists: kept when the answer is No, Pump2.ipt is added
             Answer("No", "CustomMsgBox")
             AddFiles(oForm, sRoot, True, "Valves")
-            Assert.Equal(sRoot & "|" & Path.Combine("Pumps", "Small"), FolderOf("Pump2.ipt"))
+            Assert.Equal(sRoot & "|Pumps\Small", FolderOf("Pump2.ipt"))
             Assert.Equal("Valves", CategoryOf("Pump2.ipt"))
             Assert.Equal("Pumps", CategoryOf("Pump1.ipt"))
             Answer("Yes", "CustomMsgBox")

@@ -6,6 +6,7 @@
 Friend Module AddGeometryUI
 
     Private oFailure As Exception
+    Private oDialogs As New List(Of Form)
 
     ''' <summary>Points the catalogue at a new temporary folder with this tree and categories;
     ''' returns the folder (its "Lib" holds Pumps\Pump1.ipt, Pumps\Small\Pump2.ipt, Valves\Valve.dwg,
@@ -66,6 +67,7 @@ Friend Module AddGeometryUI
                                     For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                         If oForm.Visible AndAlso (oForm.Name = Name OrElse oForm.GetType().Name = Name) Then
                                             oTimer.Stop()
+                                            oDialogs.Add(oForm)
                                             Try
                                                 Act(oForm)
                                             Catch ex As Exception
@@ -84,10 +86,13 @@ Friend Module AddGeometryUI
         WhenShown(BoxType, Sub(oBox) oBox.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = ButtonText).PerformClick())
     End Sub
 
-    ''' <summary>Throws what went wrong inside a dialog.</summary>
+    ''' <summary>Disposes the dialogs answered (Mono's finalizer of an undisposed dialog with an owner
+    ''' lays out its owner from the finalizer thread); throws what went wrong inside one.</summary>
     Sub CheckDialogs()
         Dim ex As Exception = oFailure
         oFailure = Nothing
+        oDialogs.ForEach(Sub(oForm) oForm.Dispose())
+        oDialogs.Clear()
         If ex IsNot Nothing Then Throw New Exception("In a dialog: " & ex.Message, ex)
     End Sub
 

@@ -1,0 +1,175 @@
+''' <summary>The jobs of the catalogue manager (fManageCADFiles) and the dialogs it opens, and the link picker.</summary>
+<Collection("AddGeometry")>
+Public Class ManageCADFilesTest
+
+    Private sDir As String = NewCatalogue("Pumps", "Valves")
+
+    Public Sub New()
+        Using oData As New AG.GeometryData()
+            oData.InsertGeometry("Pump1.ipt", "Pumps", RootOf(), "Pumps", False)
+            oData.InsertGeometry("Valve.dwg", "Valves", RootOf(), "Valves", False)
+            oData.InsertGeometry("Ball.png", "Valves", RootOf(), "Valves", False)
+            oData.InsertGeometry("Other.dwg", "Valves", RootOf("Lib2"), "Valves", False)
+        End Using
+    End Sub
+
+    Private Function RootOf(Optional ByVal Name As String = "Lib") As String
+        Return Path.Combine(sDir, Name)
+    End Function
+
+    Private Function Count(ByVal Sql As String) As Long
+        Return Convert.ToInt64(Scalar(Sql))
+    End Function
+
+    Private Function Grid(ByVal oForm As Form) As DataGridView
+        Return F(oForm, "DGVSearchResults")
+    End Function
+
+    ''' <summary>Selects the grid row of this file, which fills the details panel and the preview.</summary>
+    Private Sub SelectFile(ByVal oForm As Form, ByVal FileName As String)
+        Grid(oForm).Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("FileName").Value = FileName).Selected = True
+    End Sub
+
+    <Fact>
+    Public Sub FiltersChangesAndDeletesFiles()
+        Using oData As New AG.GeometryData()
+            oData.InsertLinkData("Valve.dwg", 7)
+        End Using
+        Using oForm = Shown(New AG.fManageCADFiles)
+            Assert.Equal(4, Grid(oForm).Rows.Count)
+            F(oForm, "cmbCategory").SelectedItem = "Valves"
+            Assert.Equal(3, Grid(oForm).Rows.Count)
+            F(oForm, "TxtfilterFileName").Text = "va"
+            Assert.Equal("Valve.dwg", Grid(oForm).Rows.Cast(Of DataGridViewRow).Single().Cells("FileName").Value)
+            SelectFile(oForm, "Valve.dwg")
+            F(oForm, "cmbSelecteditemCategory").SelectedItem = "Pumps"
+            F(oForm, "tbsSaveDoc").PerformClick()
+            Assert.Equal("Pumps", Scalar("Select CategoryName From CADFiles c, Category k Where c.CategoryID = k.CategoryID And FileName = 'Valve.dwg'"))
+            ' delete, with its component link, after asking
+            SelectFile(oForm, "Valve.dwg")
+            Answer("Yes")
+            F(oForm, "tbsDeleteDoc").PerformClick()
+            CheckDialogs()
+            Assert.Equal(0L, Count("Select Count(*) From CADFiles Where FileName = 'Valve.dwg'"))
+            Assert.Equal(0L, Count("Select Count(*) From ComponentCADFile"))
+            Assert.Equal(0, Grid(oForm).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddsFilesFromTheManager()
+        Using oForm = Shown(New AG.fManageCADFiles)
+            WhenShown("AddGeometryForm", Sub(oAdd)
+                                             F(oAdd, "WebDocument").Checked = True
+                                             F(oAdd, "url").Text = "http://example.com/a/b.pdf"
+                                             F(oAdd, "cmbWebCategory").Text = "Pumps"
+                                             F(oAdd, "butOK").PerformClick()
+                                         End Sub)
+            F(oForm, "tbsAddDoc").PerformClick()
+            CheckDialogs()
+            Assert.Equal(5, Grid(oForm).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChoosesFileUnderRootFolderAsNewPath()
+        Using oForm = Shown(New AG.fManageCADFiles)
+            SelectFile(oForm, "Pump1.ipt")
+            WhenShown("FSelectFile", Sub(oSelect)
+                                         Dim oTree As TreeView = F(oSelect, "trvSubFolder")
+                                         Assert.Equal(Path.Combine(RootOf(), "Pumps"), oTree.SelectedNode.Name)
+                                         Assert.Equal("Pump1.ipt", F(oSelect, "lsbDocuments").Text)
+                                         F(oSelect, "cbIncludeSubFolders").Checked = True
+                                         F(oSelect, "lsbDocuments").SelectedItem = "Pump2.ipt"
+                                         F(oSelect, "butOK").PerformClick()
+                                     End Sub)
+            F(oForm, "butBrowseSubFolder").PerformClick()
+            CheckDialogs()
+            F(oForm, "tbsSaveDoc").PerformClick()
+        End Using
+        Assert.Equal("Pumps\Small", Scalar("Select FolderName From CADFiles c, SubFolders s Where c.SubFolderID = s.SubFolderID And FileName = 'Pump2.ipt'"))
+        Assert.Equal(0L, Count("Select Count(*) From CADFiles Where FileName = 'Pump1.ipt'"))
+    End Sub
+
+    <Fact>
+    Public Sub EditsCategoriesAndRefusesOneInUse()
+        Using oForm = Shown(New AG.fManageCADFiles)
+            WhenShown("fEditCategory", Sub(oEdit)
+                                           Dim oList As ListBox = F(oEdit, "lsCategories")
+                                           F(oEdit, "TxtCategoryName").Text = "Gears"
+                                           F(oEdit, "ButAddCategory").PerformClick()
+                                           oList.SelectedItem = "Gears"
+                                           F(oEdit, "TxtCategoryName").Text = "Gear"
+                                           F(oEdit, "ButModifyCategory").PerformClick()
+                                           oList.SelectedItem = "Pumps"
+                                           Answer("OK")
+                                           F(oEdit, "ButDelCategory").PerformClick()
+                                           oList.SelectedItem = "Gear"
+                                           Answer("Yes")
+                                           F(oEdit, "ButDelCategory").PerformClick()
+                                           F(oEdit, "ButAddCategory").Enabled = True
+                                           F(oEdit, "TxtCategoryName").Text = "Seals"
+                                           F(oEdit, "ButAddCategory").PerformClick()
+                                           F(oEdit, "butOK").PerformClick()
+                                       End Sub)
+            SelectFile(oForm, "Pump1.ipt")
+            F(oForm, "butEditCategory").PerformClick()
+            CheckDialogs()
+            Assert.Equal({"Pumps", "Seals", "Valves"}, CType(F(oForm, "cmbSelecteditemCategory"), ComboBox).Items.Cast(Of Object).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RenamesAndMergesRootFolders()
+        Directory.CreateDirectory(Path.Combine(RootOf("Lib3"), "Valves"))
+        Using oForm = Shown(New AG.fManageCADFiles)
+            WhenShown("fEditFolder", Sub(oEdit)
+                                         Dim oList As ListBox = F(oEdit, "lsFolders")
+                                         oList.SelectedItem = RootOf("Lib2")
+                                         F(oEdit, "txtFolderName").Text = RootOf("Lib3")
+                                         F(oEdit, "butUpdate").PerformClick()
+                                         oList.SelectedItem = RootOf("Lib3")
+                                         F(oEdit, "txtFolderName").Text = RootOf()
+                                         F(oEdit, "butUpdate").PerformClick()
+                                         F(oEdit, "CmdOK").PerformClick()
+                                     End Sub)
+            F(oForm, "tsbEditRootFolder").PerformClick()
+            CheckDialogs()
+        End Using
+        Assert.Equal(RootOf(), Scalar("Select FolderPath From FolderPath"))
+        Assert.Equal(1L, Count("Select Count(*) From SubFolders Where FolderName = 'Valves'"))
+        Assert.Equal(3L, Count("Select Count(*) From CADFiles c, SubFolders s Where c.SubFolderID = s.SubFolderID And FolderName = 'Valves'"))
+    End Sub
+
+    <Fact>
+    Public Sub PicksCADFileToLinkWithPreview()
+        Dim oForm = Shown(New AG.fLinkCADFile)
+        ' OK closes the form, which disposes it when not shown as a dialog
+        Dim oGrid As DataGridView = Grid(oForm)
+        F(oForm, "cmbCategory").SelectedItem = "Valves"
+        F(oForm, "TxtfilterFileName").Text = "Ba"
+        Assert.Equal(1, oGrid.Rows.Count)
+        F(oForm, "TxtfilterFileName").Text = ""
+        Assert.Equal(3, oGrid.Rows.Count)
+        oGrid.CurrentCell = oGrid.Rows(1).Cells("FileName")
+        oGrid.Rows(1).Selected = True
+        Assert.NotNull(F(oForm, "Image1").BackgroundImage)
+        F(oForm, "butOK").PerformClick()
+        Assert.Equal(DialogResult.OK, oForm.DialogResult)
+        Assert.Equal({"Ball.png", "Valves", RootOf() & "\Valves"}, {oForm.SelectedCADFile.FileName, oForm.SelectedCADFile.Description, oForm.SelectedCADFile.FolderPath})
+    End Sub
+
+    <Fact>
+    Public Sub ShowsThumbnailsOfImageAndOtherFiles()
+        Using oForm = Shown(New AG.fManageCADFiles)
+            Dim oPreview As PictureBox = F(oForm, "Image1")
+            SelectFile(oForm, "Ball.png")
+            Assert.Equal(New Size(256, 192), oPreview.BackgroundImage.Size)
+            Assert.False(F(oForm, "lblPreview").Visible)
+            SelectFile(oForm, "Pump1.ipt")
+            Assert.NotNull(oPreview.BackgroundImage)
+            Assert.False(F(oForm, "lblPreview").Visible)
+        End Using
+    End Sub
+
+End Class
