@@ -506,7 +506,7 @@ Public Class GeometryData
     ''' <summary>
     ''' Merges the old root's subfolders into the new root. Where a subfolder of the same name
     ''' already exists under the new root, its files move there and the old subfolder is deleted.
-    ''' Otherwise subfolders are reparented by FolderID. Step results are not checked, and the
+    ''' Otherwise the subfolder is reparented to the new root. Step results are not checked, and the
     ''' function returns True once the loop finishes.
     ''' </summary>
     Public Function ChangeRootFolder(ByVal oldFolderPath As String, ByVal newFolderPath As String) As Boolean
@@ -526,7 +526,7 @@ Public Class GeometryData
                 DeleteSubFolder(oldSubfolderID)
             Else
                 Dim sqlCommandText As String
-                sqlCommandText = "Update SubFolders set FolderID=" & newRootFolderId & " Where FolderID=" & oldRootFolderId
+                sqlCommandText = "Update SubFolders set FolderID=" & newRootFolderId & " Where FolderID=" & oldRootFolderId & " And FolderName=" & AddQuotes(SubFolderPath)
                 TransactedCommandExicuteNonQuery(sqlCommandText)
             End If
         Next

@@ -1,0 +1,50 @@
+''' <summary>The rules of the catalogue (GeometryData) the jobs rest on.</summary>
+<Collection("AddGeometry")>
+Public Class GeometryDataTest
+
+    Private sDir As String = NewCatalogue("Pumps", "Valves")
+
+    Private Function Count(ByVal Sql As String) As Long
+        Return Convert.ToInt64(Scalar(Sql))
+    End Function
+
+    <Fact>
+    Public Sub InsertsUpdatesAndDeletesFilesWithTheirFolders()
+        Using oData As New AG.GeometryData()
+            Assert.False(oData.isGeometryExists("Pump1.ipt"))
+            Assert.True(oData.InsertGeometry("Pump1.ipt", "Pumps", "C:\Lib", "Pumps", False))
+            Assert.True(oData.InsertGeometry("Pump2.ipt", "Pumps", "C:\Lib", "Pumps", False))
+            Assert.True(oData.isGeometryExists("Pump1.ipt"))
+            Assert.Equal(1L, Count("Select Count(*) From SubFolders"))
+            Assert.False(oData.isWebFolder("C:\Lib"))
+            ' renamed and moved to another folder of another root, with another category
+            Assert.True(oData.UpdateGeometry("Pump2.ipt", "Pump3.ipt", "Valves", "Valves", "D:\Lib", False))
+            Assert.False(oData.isGeometryExists("Pump2.ipt"))
+            Assert.Equal("D:\Lib", oData.GetRootPath("Pump3.ipt"))
+            Assert.True(oData.isCategoryInUse("Valves"))
+            Assert.True(oData.DeleteGeometry("Pump1.ipt"))
+            Assert.False(oData.isGeometryExists("Pump1.ipt"))
+            ' clean-up drops the folder and root no file uses any more
+            oData.CleanRootFolders()
+            Assert.Equal("D:\Lib", Scalar("Select FolderPath From FolderPath"))
+            Assert.Equal("Valves", Scalar("Select FolderName From SubFolders"))
+            Assert.Equal(1L, Count("Select Count(*) From FolderPath"))
+            Assert.False(oData.isCategoryInUse("Pumps"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MergesEachSubFolderOfARootOnce()
+        Using oData As New AG.GeometryData()
+            oData.InsertGeometry("A.ipt", "Pumps", "C:\Old", "A", False)
+            oData.InsertGeometry("B.ipt", "Pumps", "C:\Old", "B", False)
+            oData.InsertGeometry("B2.ipt", "Pumps", "C:\New", "B", False)
+            oData.ChangeRootFolder("C:\Old", "C:\New")
+            oData.DeleteFolder("C:\Old")
+        End Using
+        Assert.Equal(2L, Count("Select Count(*) From SubFolders s, FolderPath p Where s.FolderID = p.ID And FolderPath = 'C:\New'"))
+        Assert.Equal(2L, Count("Select Count(*) From CADFiles c, SubFolders s Where c.SubFolderID = s.SubFolderID And FolderName = 'B'"))
+        Assert.Equal(1L, Count("Select Count(*) From SubFolders Where FolderName = 'B'"))
+    End Sub
+
+End Class
