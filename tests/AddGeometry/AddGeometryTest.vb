@@ -1,5 +1,4 @@
 ''' <summary>The jobs of the CAD-file catalogue (004), driven through its forms.</summary>
-<Collection("AddGeometry")>
 Public Class AddGeometryTest
 
     Private Function FolderOf(ByVal FileName As String) As Object

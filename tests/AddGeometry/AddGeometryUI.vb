@@ -1,3 +1,7 @@
+' The forms of all parts draw through libgdiplus and fontconfig, which crash when two test
+' collections draw at once under Mono: the tests run one after the other.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' What the AddGeometry tests share: a catalogue (GeometryData.mdb as the build makes it) and a
 ''' folder tree of CAD files in a temporary folder, the forms' controls by name, and answers to

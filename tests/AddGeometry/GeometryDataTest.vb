@@ -1,5 +1,4 @@
 ''' <summary>The rules of the catalogue (GeometryData) the jobs rest on.</summary>
-<Collection("AddGeometry")>
 Public Class GeometryDataTest
 
     Private sDir As String = NewCatalogue("Pumps", "Valves")

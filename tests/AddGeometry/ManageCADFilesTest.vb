@@ -1,5 +1,4 @@
 ''' <summary>The jobs of the catalogue manager (fManageCADFiles) and the dialogs it opens, and the link picker.</summary>
-<Collection("AddGeometry")>
 Public Class ManageCADFilesTest
 
     Private sDir As String = NewCatalogue("Pumps", "Valves")
