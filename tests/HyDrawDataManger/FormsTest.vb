@@ -1,6 +1,3 @@
-' The forms share CUtility's settings and WinForms' one UI thread: no test runs beside another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' The dialogs of HyDrawDataManger, driven as their callers do (shown, controls set, OK
 ''' clicked), on a base library "Base" and its child "Mine" built from the shipped schemas.
