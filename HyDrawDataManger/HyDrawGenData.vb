@@ -63,22 +63,56 @@ Public Class HyDrawGenData
 
 #Region " SQL library "
     ' The SQL-library mode (CUtility.UseSQLLibrary) keeps each library in a database of the
-    ' server instead of a file; these are filled in with that mode.
+    ' server (named after the library) instead of a file. A new library's database gets the
+    ' tables of the main database, which on the server holds the library tables with the
+    ' catalogue.
 
     Public Function CreateNewSQLDatabase(ByVal DatabaseName As String) As Boolean
-        Return False
+        Return ExecuteOnServer("master", "CREATE DATABASE [" & DatabaseName & "]")
     End Function
 
+    ''' <summary>Gives the database the (empty) tables of the source database, by default of the server's SymbolLibraryTemplate.</summary>
     Public Function CopyParentSchema(ByVal DatabaseName As String, ByVal SourceDatabaseName As String) As Boolean
-        Return False
+        If String.IsNullOrEmpty(SourceDatabaseName) Then SourceDatabaseName = "SymbolLibraryTemplate"
+        Dim oTables As New DataTable
+        Try
+            Using oSource As New OleDbConnection(ServerConnectionString(SourceDatabaseName))
+                oSource.Open()
+                Call New OleDbDataAdapter("Select name From sys.tables", oSource).Fill(oTables)
+            End Using
+        Catch ex As OleDbException
+            Return False
+        End Try
+        For Each oRow As DataRow In oTables.Rows
+            If Not ExecuteOnServer(DatabaseName, "SELECT * INTO [" & oRow("name") & "] FROM [" & SourceDatabaseName & "].dbo.[" & oRow("name") & "] WHERE 1=0") Then Return False
+        Next
+        Return True
     End Function
 
     Public Function RenameDatabase(ByVal OldDatabaseName As String, ByVal NewDatabaseName As String) As Boolean
-        Return False
+        Return ExecuteOnServer("master", "ALTER DATABASE [" & OldDatabaseName & "] MODIFY NAME = [" & NewDatabaseName & "]")
     End Function
 
     Public Function DeleteDatabase(ByVal DatabaseName As String) As Boolean
-        Return False
+        Return ExecuteOnServer("master", "DROP DATABASE [" & DatabaseName & "]")
+    End Function
+
+    ''' <summary>This connection's server with another database (master for the server's own statements).</summary>
+    Private Function ServerConnectionString(ByVal Catalog As String) As String
+        Return oConn.ConnectionString.Replace("Initial Catalog=" & DataBaseName & ";", "Initial Catalog=" & Catalog & ";")
+    End Function
+
+    ''' <summary>Runs a statement on a database of the server; False when the server refuses it.</summary>
+    Private Function ExecuteOnServer(ByVal Catalog As String, ByVal sqlText As String) As Boolean
+        Try
+            Using oServer As New OleDbConnection(ServerConnectionString(Catalog))
+                oServer.Open()
+                Call New OleDbCommand(sqlText, oServer).ExecuteNonQuery()
+            End Using
+            Return True
+        Catch ex As OleDbException
+            Return False
+        End Try
     End Function
 #End Region
 

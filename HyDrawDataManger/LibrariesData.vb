@@ -8,8 +8,9 @@ Public Class LibrariesData
     Private Const SymbolSelect As String = "Select DrawingName,MenuID,Path,ApplicationID,ComponentTypeID,IsStackable,DateCreated,DateModified,DisplayOrder,DateUpdated,ModifiedBy From Symbols"
 
     ''' <param name="DatabasePath">Full path of the library file</param>
-    ''' <param name="SQLDatabaseName">The library's database in SQL-library mode</param>
+    ''' <param name="SQLDatabaseName">The library's database in SQL-library mode; empty for the one named as the library file</param>
     Public Sub New(Optional ByVal DatabasePath As String = "", Optional ByVal SQLDatabaseName As String = "", Optional ByVal HydrawUtility As Object = Nothing, Optional ByVal showMsg As Short = 0)
+        If SQLDatabaseName = String.Empty Then SQLDatabaseName = Path.GetFileNameWithoutExtension(DatabasePath.Replace("\"c, Path.DirectorySeparatorChar))
         OpenConnection(DatabasePath, SQLDatabaseName, HydrawUtility)
     End Sub
 

@@ -18,7 +18,7 @@ Public Class OleDbCommand
 
     ' Runs the work on a SQLite command made from this one, and frees its statement after.
     Friend Function Run(Of T)(ByVal work As Func(Of SqliteCommand, T)) As T
-        Using Cmd As New SqliteCommand(CommandText, Connection.Inner)
+        Using Cmd As New SqliteCommand(If(Connection.ServerFolder Is Nothing, CommandText, OleDbException.Wrap(Function() Connection.ServerStatement(CommandText))), Connection.Inner)
             If Transaction IsNot Nothing Then Cmd.Transaction = Transaction.Inner
             For Each P As OleDbParameter In Parameters
                 Cmd.Parameters.Add(New SqliteParameter() With {.Value = P.Value})

@@ -118,16 +118,15 @@ Public Class GeometryData
 
             End If
         Catch ex As Exception   'show the exception here in sql case
-            ' On this path no message box is raised. The only effect is recording SQLDB in the
-            ' shared PrevLibName, and either way the constructor returns with the connection not
+            ' In SQL mode CheckDBExistence tells the user of a missing database and SQLDB is recorded
+            ' in the shared PrevLibName; either way the constructor returns with the connection not
             ' open. With the Access file, exceptions of other types end up here and are dropped
             ' without a message.
             If UseSQLLibrary Then  'do not show error message in Ole DB expects table name, which is not expected and would confuse the user (we just switched to SQL database by mistake)
                 If showMsg = 0 Then  'in case of setting minimizing the error messages
-                    ' VB And does not short-circuit, so CheckDBExistence runs even when
-                    ' PrevLibName already equals SQLDB. PrevLibName changes only when the name
-                    ' differs and the database is reported missing.
-                    If Not PrevLibName.Equals(SQLDB) And Not CheckDBExistence(SQLDB, UserName, Password) Then
+                    ' CheckDBExistence (which tells the user) runs only when PrevLibName differs
+                    ' from SQLDB, so a missing database is reported once.
+                    If Not PrevLibName.Equals(SQLDB) AndAlso Not CheckDBExistence(SQLDB, UserName, Password) Then
                         PrevLibName = SQLDB
                         Exit Sub
                     End If
