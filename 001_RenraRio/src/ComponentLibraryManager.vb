@@ -13,6 +13,7 @@ Public Class ComponentLibraryManager
     ''' </summary>
     Public Shared Sub SetResourceManager(ByVal oResourceManager As VestLocalization.ResManager)
         resManager = oResourceManager
+        SymbolLibraryUI.SetResourceManager(oResourceManager)
     End Sub
 
 

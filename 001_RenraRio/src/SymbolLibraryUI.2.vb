@@ -377,10 +377,7 @@ Partial Public Class SymbolLibraryUI
         End If
         NodeSelectedProgramatcally = False
     End Sub
-    ''' <summary>
-    ''' Only the menu item is wired here; tsbMoveDown.Click is not handled by this method.
-    ''' </summary>
-    Private Sub tsmMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmMoveDown.Click
+    Private Sub tsmMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmMoveDown.Click, tsbMoveDown.Click
         NodeSelectedProgramatcally = True
         If Not TreeViewHyDwExplorer.SelectedNode Is Nothing Then
             Dim sDatabasePath As String = GetDataBasePathByLibraryName(mvarCurrentLibraryName)

@@ -53,4 +53,8 @@ Partial Class SymbolLibraryUI
     Friend WithEvents tsmImportSymbol As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsbImportSymbol As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents tsbMoveUp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsbMoveDown As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsImportSymbol As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
+    Private components As System.ComponentModel.IContainer
 End Class

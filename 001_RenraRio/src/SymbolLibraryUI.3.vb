@@ -180,7 +180,7 @@ Partial Public Class SymbolLibraryUI
         SplitContainerSearchOptions.Panel2Collapsed = False
     End Sub
 
-    Private Sub ToolStripButton1_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripButton1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton1.Click
 
         Try
             Dim ProdTestTimep As String = "ProductionTestTime"
@@ -226,7 +226,7 @@ End Class
 
 Partial Public Class SymbolLibraryUI
 
-    Private Sub tsbEditSymbolProp_Click(sender As Object, e As EventArgs)
+    Private Sub tsbEditSymbolProp_Click(sender As Object, e As EventArgs) Handles tsbEditSymbolProp.Click
 
         Dim itemIndx As ListViewItem = Nothing
 
@@ -265,7 +265,7 @@ Partial Public Class SymbolLibraryUI
 
 #Region "Cut/Copy/Paste"
 
-    Private Sub tsmCutCopySymbl_Click(sender As Object, e As EventArgs)
+    Private Sub tsmCutCopySymbl_Click(sender As Object, e As EventArgs) Handles TsmCutSymbl.Click, TsmCopySymbl.Click
         Try
             Me.Cursor = Cursors.WaitCursor
             Dim dwgPath As String
@@ -440,7 +440,7 @@ Partial Public Class SymbolLibraryUI
         End Try
     End Function
 
-    Private Sub tsmPasteSymbl_Click(sender As Object, e As EventArgs)
+    Private Sub tsmPasteSymbl_Click(sender As Object, e As EventArgs) Handles TsmPasteSymbl.Click
 
         Me.Cursor = Cursors.WaitCursor
         Dim pastedCnt As Integer = 0

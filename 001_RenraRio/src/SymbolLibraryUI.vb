@@ -19,7 +19,7 @@ Partial Public Class SymbolLibraryUI
     Private SearchedSymbolsViews As Boolean
     Private ParentLibraryDrawingNames As Collection
     Private oIsDeleted As Boolean
-    Private oResManager As ResManager
+    Private Shared oResManager As ResManager
     Private strSelectedmodelCode As String
     Private MultiplSymblSelectd As Boolean
     Private cutSymbol As Integer
@@ -587,5 +587,161 @@ Partial Public Class SymbolLibraryUI
             oEditForm.ShowDialog()
         End If
     End Sub
+
+    Public Shared Sub SetResourceManager(ByVal oResMgr As ResManager)
+        oResManager = oResMgr
+    End Sub
+
+    ''' <summary>The current library; the library list sets it when another is chosen.</summary>
+    Public Property SelectedLibrary() As String
+        Get
+            Return mvarCurrentLibraryName
+        End Get
+        Set(ByVal value As String)
+            mvarCurrentLibraryName = value
+        End Set
+    End Property
+
+    Public Property IsSubSystem() As Boolean
+        Get
+            Return mvarIsSubSystem
+        End Get
+        Set(ByVal value As Boolean)
+            mvarIsSubSystem = value
+        End Set
+    End Property
+
+    ''' <summary>In edit-symbols-only mode the linked models and their properties are hidden.</summary>
+    Public Property EditSymbolsOnly() As Boolean
+        Get
+            Return SplitContainerListView.Panel2Collapsed
+        End Get
+        Set(ByVal value As Boolean)
+            SplitContainerListView.Panel2Collapsed = value
+        End Set
+    End Property
+
+    ''' <summary>Opens the selected library, else the default library, else the first in the list.</summary>
+    Public Sub ShowTreview()
+        If String.IsNullOrEmpty(mvarCurrentLibraryName) Then mvarCurrentLibraryName = ReadDefaultLibrary()
+        PopulateLibraryDropDown()
+    End Sub
+
+    ''' <summary>Lists the libraries of this mode (subsystem or not) and selects the current one, or the first.</summary>
+    Private Sub PopulateLibraryDropDown()
+        RemoveHandler cmboLibrary.SelectedIndexChanged, AddressOf cmboLibrary_SelectedIndexChanged
+        cmboLibrary.Items.Clear()
+        For i As Integer = 0 To myLibrary.GetCount - 1
+            If myLibrary.IsSubSystem(i) = mvarIsSubSystem Then cmboLibrary.Items.Add(myLibrary.GetLibraryName(i))
+        Next
+        AddHandler cmboLibrary.SelectedIndexChanged, AddressOf cmboLibrary_SelectedIndexChanged
+        cmboLibrary.SelectedIndex = Math.Max(cmboLibrary.Items.IndexOf(mvarCurrentLibraryName), Math.Min(0, cmboLibrary.Items.Count - 1))
+    End Sub
+
+    ''' <summary>Opens the current library: its ID, its parent and the parent's drawing names, its data layer and its folder tree.</summary>
+    Private Sub SelectDatabase()
+        mvarCurrentLibraryID = myLibrary.GetLibraryIDByName(mvarCurrentLibraryName)
+        mvarParentLibraryID = myLibrary.BasLibraryIDByInternalName(mvarCurrentLibraryName)
+        mvarParentLibraryName = If(mvarParentLibraryID > 0, myLibrary.GetNameByLibraryID(mvarParentLibraryID), String.Empty)
+        ParentLibraryDrawingNames = If(mvarParentLibraryID > 0, GetSymbolDrawingNames(mvarParentLibraryName), New Collection)
+        If oDataLayer IsNot Nothing Then oDataLayer.Dispose()
+        oDataLayer = New LibrariesData(GetDataBasePathByLibraryName(mvarCurrentLibraryName), String.Empty, Nothing, 0)
+        ListViewHyDwExplorer.Clear()
+        dgvLinkedModels.DataSource = Nothing
+        TreeViewHyDwExplorer.Nodes.Clear()
+        AddFolderNodes(TreeViewHyDwExplorer.Nodes, oDataLayer.GetMenuItems(), 0)
+    End Sub
+
+    ''' <summary>Adds the folders whose parent is ParentID, in their sort order, each with its subfolders; the Tag holds the folder ID.</summary>
+    Private Sub AddFolderNodes(ByVal Nodes As TreeNodeCollection, ByVal dtFolders As DataTable, ByVal ParentID As Integer)
+        For Each oRow As DataRow In dtFolders.Select("ParentID = " & ParentID, "SortOrder")
+            Dim oNode As TreeNode = Nodes.Add(CStr(oRow("MenuName")))
+            oNode.Tag = CInt(oRow("MenuID"))
+            AddFolderNodes(oNode.Nodes, dtFolders, CInt(oNode.Tag))
+        Next
+    End Sub
+
+    Private Sub TreeViewHyDwExplorer_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeViewHyDwExplorer.AfterSelect
+        ViewPageDetails(e.Node.Tag)
+    End Sub
+
+    ''' <summary>Shows the symbols of the folder in their display order.</summary>
+    Private Sub ViewPageDetails(ByVal FolderID As Integer)
+        mvarTreeNodeID = FolderID
+        SearchedSymbolsViews = False
+        ShowSymbols(oDataLayer.GetSymbolListForNodeID(FolderID), 0)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the symbols of the table (column DrawingName) in its order, each with its .gif picture
+    ''' cropped to its drawing; the item Tag holds the .gif path and ImageIndex the item's index.
+    ''' A MaxCount above 0 limits the number shown.
+    ''' </summary>
+    Private Sub ShowSymbols(ByVal dtSymbols As DataTable, ByVal MaxCount As Integer)
+        Dim sGifFolder As String = GetSymbolLibraryPathByLibraryName(mvarCurrentLibraryName) & "\gif\"
+        ListViewHyDwExplorer.BeginUpdate()
+        ListViewHyDwExplorer.Clear()
+        ListViewHyDwExplorer.LargeImageList = New ImageList With {.ColorDepth = ColorDepth.Depth32Bit, .ImageSize = New Size(64, 64)}
+        For Each oRow As DataRow In dtSymbols.Rows
+            If MaxCount > 0 AndAlso ListViewHyDwExplorer.Items.Count >= MaxCount Then Exit For
+            Dim sGif As String = sGifFolder & CStr(oRow("DrawingName")) & ".gif"
+            ListViewHyDwExplorer.LargeImageList.Images.Add(If(GetItemImage(sGif), New Bitmap(64, 64)))
+            ListViewHyDwExplorer.Items.Add(CStr(oRow("DrawingName")), ListViewHyDwExplorer.Items.Count).Tag = sGif
+        Next
+        ListViewHyDwExplorer.EndUpdate()
+    End Sub
+
+    ''' <summary>Lists the models linked to the symbol (under the parent library when there is one) and keeps its path in the grid's Tag.</summary>
+    Private Sub PopulateLinkedModelsData(ByVal SymbolPath As String)
+        Dim libid As Integer = If(mvarParentLibraryID > 0, mvarParentLibraryID, mvarCurrentLibraryID)
+        Dim oCompData As New ComponentData
+        Dim dtModels As DataTable = oCompData.GetModelDataLinkedToSymbol(oUtility.GetFileNameWithOutExt(SymbolPath), libid)
+        oCompData.Dispose()
+        mvarUpdatingLinkedModelList = True
+        dgvLinkedModels.DataSource = dtModels.DefaultView.ToTable(False, "ModelCode", "Description", "Manufacturer")
+        mvarUpdatingLinkedModelList = False
+        dgvLinkedModels.Tag = SymbolPath
+        lblResultStatus.Visible = dtModels.Rows.Count = 0
+        dgvLinkedModels_SelectionChanged(dgvLinkedModels, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Shows the models linked to the first selected symbol.</summary>
+    Private Sub ListViewHyDwExplorer_Click(sender As Object, e As EventArgs) Handles ListViewHyDwExplorer.Click
+        If ListViewHyDwExplorer.SelectedItems.Count > 0 Then PopulateLinkedModelsData(CStr(ListViewHyDwExplorer.SelectedItems(0).Tag))
+    End Sub
+
+    ''' <summary>The right button opens the symbol menu; the point is kept as the paste position.</summary>
+    Private Sub ListViewHyDwExplorer_MouseUp(sender As Object, e As MouseEventArgs) Handles ListViewHyDwExplorer.MouseUp
+        MousePointrLocn = e.Location
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            tsmDeleteSymbol.Enabled = tsbDeleteSymbol.Enabled
+            ContextMenuSymbols.Show(ListViewHyDwExplorer, e.Location)
+        End If
+    End Sub
+
+    ''' <summary>A symbol is dragged onto a folder of the tree, which moves it there.</summary>
+    Private Sub ListViewHyDwExplorer_ItemDrag(sender As Object, e As ItemDragEventArgs) Handles ListViewHyDwExplorer.ItemDrag
+        ListViewHyDwExplorer.DoDragDrop(e.Item, DragDropEffects.Move)
+    End Sub
+
+    ''' <summary>
+    ''' The edge of the drawing on the given side: 1 top (first row), 2 left (first column),
+    ''' 3 bottom and 4 right (one past the last row or column) with a pixel that is neither white
+    ''' nor transparent; 0 when there is none.
+    ''' </summary>
+    Private Function GetNonWhitePixel(ByVal oBitmap As Bitmap, ByVal Side As Integer) As Integer
+        Dim bRows As Boolean = Side = 1 OrElse Side = 3
+        Dim iLength As Integer = If(bRows, oBitmap.Height, oBitmap.Width)
+        For i As Integer = 0 To iLength - 1
+            Dim iLine As Integer = If(Side <= 2, i, iLength - 1 - i)
+            For j As Integer = 0 To If(bRows, oBitmap.Width, oBitmap.Height) - 1
+                Dim oColor As Color = If(bRows, oBitmap.GetPixel(j, iLine), oBitmap.GetPixel(iLine, j))
+                If oColor.A > 0 AndAlso (oColor.R < 255 OrElse oColor.G < 255 OrElse oColor.B < 255) Then Return If(Side <= 2, iLine, iLine + 1)
+            Next
+        Next
+        Return 0
+    End Function
+
+    Private DragSelectedNode As TreeNode
 
 End Class
