@@ -172,9 +172,9 @@ Partial Public Class SymbolLibraryUI
             Dim ptImg As Point = New Point(rect.Location.X - 1, rect.Location.Y + 2)
             Dim bmEx As Image = Nothing
 
-            ' Nodes whose bounds start at X 0 are not drawn. The string "0" is converted to a
-            ' number for the comparison.
-            If (Not e.Node.Bounds.X = "0") Then
+            ' Nodes with empty bounds (not laid out) are not drawn; under Mono a root node starts
+            ' at X 0.
+            If (Not e.Node.Bounds.IsEmpty) Then
                 If (e.Node.IsExpanded Or e.Node.Nodes.Count < 1) Then
                     bmEx = My.Resources.collapse_16
                 Else
@@ -213,7 +213,7 @@ Partial Public Class SymbolLibraryUI
             End If
         Else
             ' Leaf folders get no expand or collapse glyph, only the folder icon and the text.
-            If (Not e.Node.Bounds.X = "0") Then
+            If (Not e.Node.Bounds.IsEmpty) Then
                 Dim ptImg2 As Point = New Point(rect.Location.X + 17, rect.Location.Y + 2)
                 Dim bmEx2 As Image
                 If e.Node.IsSelected Then

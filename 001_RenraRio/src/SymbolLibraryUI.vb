@@ -654,7 +654,7 @@ Partial Public Class SymbolLibraryUI
 
     ''' <summary>Adds the folders whose parent is ParentID, in their sort order, each with its subfolders; the Tag holds the folder ID.</summary>
     Private Sub AddFolderNodes(ByVal Nodes As TreeNodeCollection, ByVal dtFolders As DataTable, ByVal ParentID As Integer)
-        For Each oRow As DataRow In dtFolders.Select("ParentID = " & ParentID, "SortOrder")
+        For Each oRow As DataRow In dtFolders.Select("ParentMenuID = " & ParentID, "SortOrder")
             Dim oNode As TreeNode = Nodes.Add(CStr(oRow("MenuName")))
             oNode.Tag = CInt(oRow("MenuID"))
             AddFolderNodes(oNode.Nodes, dtFolders, CInt(oNode.Tag))
@@ -673,18 +673,18 @@ Partial Public Class SymbolLibraryUI
     End Sub
 
     ''' <summary>
-    ''' Shows the symbols of the table (column DrawingName) in its order, each with its .gif picture
+    ''' Shows the symbols of the table (columns DrawingName, Path) in its order, each with its .gif picture
     ''' cropped to its drawing; the item Tag holds the .gif path and ImageIndex the item's index.
     ''' A MaxCount above 0 limits the number shown.
     ''' </summary>
     Private Sub ShowSymbols(ByVal dtSymbols As DataTable, ByVal MaxCount As Integer)
-        Dim sGifFolder As String = GetSymbolLibraryPathByLibraryName(mvarCurrentLibraryName) & "\gif\"
+        Dim sSymbolsFolder As String = GetSymbolLibraryPathByLibraryName(mvarCurrentLibraryName)
         ListViewHyDwExplorer.BeginUpdate()
         ListViewHyDwExplorer.Clear()
         ListViewHyDwExplorer.LargeImageList = New ImageList With {.ColorDepth = ColorDepth.Depth32Bit, .ImageSize = New Size(64, 64)}
         For Each oRow As DataRow In dtSymbols.Rows
             If MaxCount > 0 AndAlso ListViewHyDwExplorer.Items.Count >= MaxCount Then Exit For
-            Dim sGif As String = sGifFolder & CStr(oRow("DrawingName")) & ".gif"
+            Dim sGif As String = LibrariesData.SymbolFilePath(sSymbolsFolder, oRow("Path").ToString, CStr(oRow("DrawingName")), "gif")
             ListViewHyDwExplorer.LargeImageList.Images.Add(If(GetItemImage(sGif), New Bitmap(64, 64)))
             ListViewHyDwExplorer.Items.Add(CStr(oRow("DrawingName")), ListViewHyDwExplorer.Items.Count).Tag = sGif
         Next
