@@ -12,7 +12,7 @@ Public MustInherit Class RenraRioFixture
     Protected UI As RenraRio.SymbolLibraryUI
     ''' <summary>The texts of dialogs and message boxes that no test answered; they were cancelled.</summary>
     Protected ReadOnly Unanswered As New List(Of String)
-    Private ReadOnly oGuard As New Timer With {.Interval = 3000}
+    Private ReadOnly oGuard As New Timer With {.Interval = 2000}
 
     Public Sub New()
         Directory.CreateDirectory(DataPath)
@@ -26,13 +26,14 @@ Public MustInherit Class RenraRioFixture
         RunSql(Path.Combine(DataPath, "ComponentData.mdb"), "Insert Into ComponentTypes (ComponentType,ApplicationID) Values ('Directional valve',1),('Check valve',1)")
         AddLibrary("Standard", False, 0, {"Valves", "Pumps"})
         AddLibrary("SubSys", True, 0, {"Valves", "Pumps"})
+        Dim oLastTop As Form = Nothing
         AddHandler oGuard.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If oForm.Modal Then
-                                            Unanswered.Add(oForm.Text & ": " & String.Join(" ", oForm.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                                            oForm.DialogResult = DialogResult.Cancel
-                                        End If
-                                    Next
+                                    Dim oTop As Form = TopDialog()
+                                    If oTop IsNot Nothing AndAlso oTop Is oLastTop Then
+                                        Unanswered.Add(oTop.Text & ": " & String.Join(" ", oTop.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                        oTop.DialogResult = DialogResult.Cancel
+                                    End If
+                                    oLastTop = oTop
                                 End Sub
         oGuard.Start()
     End Sub
@@ -157,17 +158,19 @@ Public MustInherit Class RenraRioFixture
         End Using
     End Function
 
-    ''' <summary>Runs Action on the next dialog or message box that opens (they are modal).</summary>
+    ''' <summary>The dialog or message box on top (they are modal); Nothing when none is open.</summary>
+    Protected Shared Function TopDialog() As Form
+        Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+    End Function
+
+    ''' <summary>Runs Action on the next dialog or message box that opens on top.</summary>
     Protected Shared Sub OnDialog(ByVal Action As Action(Of Form))
+        Dim oOpen As Form = TopDialog()
         Dim oTimer As New Timer With {.Interval = 100}
         AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If oForm.Modal AndAlso oForm.Visible Then
-                                            oTimer.Dispose()
-                                            Action(oForm)
-                                            Return
-                                        End If
-                                    Next
+                                    If TopDialog() Is Nothing OrElse TopDialog() Is oOpen OrElse TopDialog().DialogResult <> DialogResult.None Then Return
+                                    oTimer.Dispose()
+                                    Action(TopDialog())
                                 End Sub
         oTimer.Start()
     End Sub

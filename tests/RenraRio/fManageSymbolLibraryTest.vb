@@ -49,7 +49,7 @@ Public Class fManageSymbolLibraryTest
         ManageLibraries(Sub()
                             Answer(DialogResult.OK)
                             Add("standard", "None")
-                            Add("  ", "None")
+                            CType(Item(oDialog, "TextBoxLibraryName"), TextBox).Text = "  "
                             bAddEnabled = CType(Item(oDialog, "ButtonAddNew"), Button).Enabled
                             For Each cKey As Char In "a\/:*?""<>|"
                                 Dim oKey As New KeyPressEventArgs(cKey)
