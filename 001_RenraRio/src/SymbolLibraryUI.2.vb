@@ -23,6 +23,8 @@ Partial Public Class SymbolLibraryUI
             Dim selNode As TreeNode
             p = New Point(e.X, e.Y)
             selNode = TreeViewHyDwExplorer.GetNodeAt(TreeViewHyDwExplorer.PointToClient(p))
+            ' A symbol dropped below the folders stays where it is.
+            If selNode Is Nothing AndAlso ChildNode Is Nothing Then Exit Sub
 
             Dim oSymbolList As New CSymbolList
             Dim oLibData As LibrariesData
@@ -73,9 +75,8 @@ Partial Public Class SymbolLibraryUI
                                 selNode.Nodes.Add(ChildNode)
                                 oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
                             Else
-                                ' Refuses the move when the target's direct parent is the dragged
-                                ' folder.
-                                If selNode.Parent.Tag.ToString.Trim <> ChildNode.Tag.ToString.Trim Then
+                                ' Refuses the move when the target lies inside the dragged folder.
+                                If Not selNode.FullPath.StartsWith(ChildNode.FullPath & TreeViewHyDwExplorer.PathSeparator) Then
                                     ChildNode.Remove()
                                     selNode.Nodes.Add(ChildNode)
                                     oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)

@@ -516,7 +516,7 @@ Partial Public Class SymbolLibraryUI
                             Else
                                 Continue For
                             End If
-                        ElseIf cutSymbol = 1 AndAlso oDataLayer.UpdateSymbolFolder(dwgName, CStr(crntNodeID)) Then
+                        ElseIf cutSymbol = 1 AndAlso oDataLayer.UpdateSymbolFolder(dwgName, CStr(crntNodeID)) AndAlso oDataLayer.UpdateDisplayOrder(firstGifIndx, dwgName) Then
                             anyCopiedFilena = True
 
                         End If
@@ -609,10 +609,10 @@ Partial Public Class SymbolLibraryUI
                     dRow = dtSymbol.Select("DrawingName = '" & System.IO.Path.GetFileNameWithoutExtension(selectedItem.Tag.ToString) & "'")
                     If Not String.IsNullOrWhiteSpace(dRow(0)("DisplayOrder").ToString) Then
                         ' Dropping on the left half of the anchor takes its place: with
-                        ' DisplayOrder 5 the result is 4, and the anchor itself moves to 5 +
-                        ' count. On the right half the result is 4 + 2 = 6, and shifting starts at
+                        ' DisplayOrder 5 the result is 5, and the anchor itself moves to 5 +
+                        ' count. On the right half the result is 5 + 1 = 6, and shifting starts at
                         ' the next item.
-                        newIndex = CInt(dRow(0)("DisplayOrder").ToString) - 1
+                        newIndex = CInt(dRow(0)("DisplayOrder").ToString)
                     Else
                         newIndex = selectedItem.Index
                     End If
@@ -621,7 +621,7 @@ Partial Public Class SymbolLibraryUI
                     ' The halfway point comes from the width of the cropped symbol image, not from
                     ' the list cell.
                     If pnt.X >= selectedItem.Position.X + bound.Width / 2 Then
-                        newIndex += 2
+                        newIndex += 1
                         nxtItemIndx += 1
                     End If
                 Else

@@ -375,7 +375,7 @@ Partial Public Class SymbolLibraryUI
                 DeleteFolderAndContents(TreeViewHyDwExplorer.SelectedNode)
                 ' The tree node is removed only after the database deletion for it and all its
                 ' subfolders has run.
-                TreeViewHyDwExplorer.Nodes.Remove(TreeViewHyDwExplorer.SelectedNode)
+                TreeViewHyDwExplorer.SelectedNode.Remove()
             End If
         End If
     End Sub
