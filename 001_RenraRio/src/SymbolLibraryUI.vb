@@ -646,9 +646,10 @@ Partial Public Class SymbolLibraryUI
         ParentLibraryDrawingNames = If(mvarParentLibraryID > 0, GetSymbolDrawingNames(mvarParentLibraryName), New Collection)
         If oDataLayer IsNot Nothing Then oDataLayer.Dispose()
         oDataLayer = New LibrariesData(GetDataBasePathByLibraryName(mvarCurrentLibraryName), String.Empty, Nothing, 0)
+        ' Under Mono, clearing the tree selects the next folder of the old one first.
+        TreeViewHyDwExplorer.Nodes.Clear()
         ListViewHyDwExplorer.Clear()
         dgvLinkedModels.DataSource = Nothing
-        TreeViewHyDwExplorer.Nodes.Clear()
         AddFolderNodes(TreeViewHyDwExplorer.Nodes, oDataLayer.GetMenuItems(), 0)
     End Sub
 

@@ -26,8 +26,10 @@ Public Class SymbolLibraryUITest
         AddLibrary("Other", False, 0, {"Other folder"})
         Open(False, "", False)
         Assert.Equal("Standard", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
+        ClickFolder("Valves")
         CType(Item(UI, "cmboLibrary"), ComboBox).SelectedItem = "Other"
         Assert.Equal("Other folder", Tree.Nodes(0).Text)
+        Assert.Equal("", Symbols())
         Open(False, "", False)
         Assert.Equal("Other", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
         Assert.Equal("Other folder", Tree.Nodes(0).Text)

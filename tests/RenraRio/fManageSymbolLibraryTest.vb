@@ -28,6 +28,7 @@ Public Class fManageSymbolLibraryTest
     <Fact>
     Public Sub LibrariesAreAddedWithOrWithoutAParent()
         Open(False, "", False)
+        ClickFolder("Valves")
         ManageLibraries(Sub()
                             Add("Mine", "None")
                             Add("Child", "Standard")
@@ -38,6 +39,7 @@ Public Class fManageSymbolLibraryTest
         Assert.True(File.Exists(DataPath & "/Child/MenuData/Child.mdb"))
         Assert.False(Directory.Exists(DataPath & "/Child/Symbols"))
         Assert.Equal({"Standard", "Mine", "Child"}, CType(Item(UI, "cmboLibrary"), ComboBox).Items.Cast(Of String))
+        Assert.Equal("", Symbols())
         Assert.Empty(Unanswered)
     End Sub
 
