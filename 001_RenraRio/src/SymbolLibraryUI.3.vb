@@ -80,7 +80,7 @@ Partial Public Class SymbolLibraryUI
     End Sub
 
 
-    Private Sub tsmImportSymbol_Click(sender As Object, e As EventArgs) Handles tsmImportSymbol.Click, tsbImportSymbol.Click
+    Private Sub tsmImportSymbol_Click(sender As Object, e As EventArgs) Handles tsmImportSymbol.Click, tsbImportSymbol.Click, tsImportSymbol.Click
 
         If TreeViewHyDwExplorer.SelectedNode Is Nothing Then
             MsgBox(oResManager.GetString("SelectFolderToImportSymbol"), MsgBoxStyle.OkOnly, Me.ParentForm.Text)

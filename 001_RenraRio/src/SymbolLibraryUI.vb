@@ -720,9 +720,31 @@ Partial Public Class SymbolLibraryUI
         End If
     End Sub
 
-    ''' <summary>A symbol is dragged onto a folder of the tree, which moves it there.</summary>
+    ''' <summary>A symbol is dragged onto a folder of the tree, which moves it there, or to another place in the list.</summary>
     Private Sub ListViewHyDwExplorer_ItemDrag(sender As Object, e As ItemDragEventArgs) Handles ListViewHyDwExplorer.ItemDrag
         ListViewHyDwExplorer.DoDragDrop(e.Item, DragDropEffects.Move)
+    End Sub
+
+    Private Sub ListViewHyDwExplorer_DragEnter(sender As Object, e As DragEventArgs) Handles ListViewHyDwExplorer.DragEnter
+        e.Effect = DragDropEffects.Move
+    End Sub
+
+    ''' <summary>The point under the mouse is kept as the paste position of the drop.</summary>
+    Private Sub ListViewHyDwExplorer_DragOver(sender As Object, e As DragEventArgs) Handles ListViewHyDwExplorer.DragOver
+        MousePointrLocn = ListViewHyDwExplorer.PointToClient(New Point(e.X, e.Y))
+        e.Effect = DragDropEffects.Move
+    End Sub
+
+    ''' <summary>A symbol dropped in the list is cut and pasted at the drop position (before or after the symbol there).</summary>
+    Private Sub ListViewHyDwExplorer_DragDrop(sender As Object, e As DragEventArgs) Handles ListViewHyDwExplorer.DragDrop
+        Dim oDropped As ListViewItem = e.Data.GetData(GetType(ListViewItem))
+        Dim oAnchor As ListViewItem = ListViewHyDwExplorer.GetItemAt(MousePointrLocn.X, MousePointrLocn.Y)
+        If oDropped Is Nothing OrElse oDropped Is oAnchor Then Exit Sub
+        ListViewHyDwExplorer.SelectedItems.Clear()
+        oDropped.Selected = True
+        TsmCutSymbl.PerformClick()
+        If oAnchor IsNot Nothing Then oAnchor.Selected = True
+        TsmPasteSymbl.PerformClick()
     End Sub
 
     ''' <summary>

@@ -208,12 +208,17 @@ Public Class SymbolLibraryUITest
     End Sub
 
     <Fact>
-    Public Sub ASymbolIsDraggedOntoAnotherFolder()
+    Public Sub ASymbolIsDraggedOntoAnotherFolderOrPlace()
         Open(False, "", False)
         ClickFolder("Valves")
-        DropOn(List.Items(0), Nothing)
-        DropOn(List.Items(0), Folder("Pumps"))
-        Assert.Equal("V2 V3", SymbolsInFile("Standard", 1))
+        Dim oPoint As Drawing.Point = List.PointToScreen(List.Items(0).Position + New Drawing.Size(3, 3))
+        Dim oDrag As New DragEventArgs(New DataObject(List.Items(2)), 0, oPoint.X, oPoint.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Raise(List, "DragOver", oDrag)
+        Raise(List, "DragDrop", oDrag)
+        Assert.Equal("V3 V1 V2", Symbols())
+        DropOn(List.Items(1), Nothing)
+        DropOn(List.Items(1), Folder("Pumps"))
+        Assert.Equal("V3 V2", SymbolsInFile("Standard", 1))
         Assert.Equal({"P1", "V1"}, SymbolsInFile("Standard", 2).Split(" "c).OrderBy(Function(s) s))
         Assert.Empty(Unanswered)
     End Sub
