@@ -16,7 +16,6 @@ Public Module MExplorer
         Application.EnableVisualStyles()
         Dim oResManager As New VestLocalization.ResManager
         ComponentLibraryManager.SetResourceManager(oResManager)
-        fManageSymbolLibrary.SetResourceManager(oResManager)
         Dim bEditSymbols As Boolean = Args.Length > 0 AndAlso CBool(Args(0))
         Dim sSelectedLibrary As String = If(Args.Length > 1, Args(1), String.Empty)
         Dim bIsSubSystem As Boolean = Args.Length > 2 AndAlso CBool(Args(2))

@@ -92,7 +92,6 @@ Public MustInherit Class RenraRioFixture
     Protected Sub Open(ByVal EditSymbols As Boolean, ByVal SelectedLibrary As String, ByVal IsSubSystem As Boolean)
         If oManager IsNot Nothing Then oManager.Close() : oManager.Dispose()
         RenraRio.ComponentLibraryManager.SetResourceManager(New VestLocalization.ResManager)
-        RenraRio.fManageSymbolLibrary.SetResourceManager(New VestLocalization.ResManager)
         oManager = New RenraRio.ComponentLibraryManager(EditSymbols, SelectedLibrary, IsSubSystem)
         oManager.Show()
         Application.DoEvents()
