@@ -111,7 +111,7 @@ Public Class SymbolLibraryUITest
         ClickFolder("Valves")
         OnDialog(Sub(f)
                      Dim oTypes As ComboBox = Item(f, "ComboComponentType")
-                         oTypes.SelectedIndex = oTypes.FindStringExact("Check valve")
+                     oTypes.SelectedIndex = oTypes.FindStringExact("Check valve")
                      CType(Item(f, "ButtonOK"), Button).PerformClick()
                  End Sub)
         CType(Item(UI, "tsmEditComponentType"), ToolStripMenuItem).PerformClick()
