@@ -23,6 +23,8 @@ Partial Public Class SymbolLibraryUI
             Dim selNode As TreeNode
             p = New Point(e.X, e.Y)
             selNode = TreeViewHyDwExplorer.GetNodeAt(TreeViewHyDwExplorer.PointToClient(p))
+            ' A symbol dropped below the folders stays where it is.
+            If selNode Is Nothing AndAlso ChildNode Is Nothing Then Exit Sub
 
             Dim oSymbolList As New CSymbolList
             Dim oLibData As LibrariesData
@@ -73,9 +75,8 @@ Partial Public Class SymbolLibraryUI
                                 selNode.Nodes.Add(ChildNode)
                                 oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
                             Else
-                                ' Refuses the move when the target's direct parent is the dragged
-                                ' folder.
-                                If selNode.Parent.Tag.ToString.Trim <> ChildNode.Tag.ToString.Trim Then
+                                ' Refuses the move when the target lies inside the dragged folder.
+                                If Not selNode.FullPath.StartsWith(ChildNode.FullPath & TreeViewHyDwExplorer.PathSeparator) Then
                                     ChildNode.Remove()
                                     selNode.Nodes.Add(ChildNode)
                                     oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
@@ -172,9 +173,9 @@ Partial Public Class SymbolLibraryUI
             Dim ptImg As Point = New Point(rect.Location.X - 1, rect.Location.Y + 2)
             Dim bmEx As Image = Nothing
 
-            ' Nodes whose bounds start at X 0 are not drawn. The string "0" is converted to a
-            ' number for the comparison.
-            If (Not e.Node.Bounds.X = "0") Then
+            ' Nodes with empty bounds (not laid out) are not drawn; under Mono a root node starts
+            ' at X 0.
+            If (Not e.Node.Bounds.IsEmpty) Then
                 If (e.Node.IsExpanded Or e.Node.Nodes.Count < 1) Then
                     bmEx = My.Resources.collapse_16
                 Else
@@ -213,7 +214,7 @@ Partial Public Class SymbolLibraryUI
             End If
         Else
             ' Leaf folders get no expand or collapse glyph, only the folder icon and the text.
-            If (Not e.Node.Bounds.X = "0") Then
+            If (Not e.Node.Bounds.IsEmpty) Then
                 Dim ptImg2 As Point = New Point(rect.Location.X + 17, rect.Location.Y + 2)
                 Dim bmEx2 As Image
                 If e.Node.IsSelected Then
@@ -377,10 +378,7 @@ Partial Public Class SymbolLibraryUI
         End If
         NodeSelectedProgramatcally = False
     End Sub
-    ''' <summary>
-    ''' Only the menu item is wired here; tsbMoveDown.Click is not handled by this method.
-    ''' </summary>
-    Private Sub tsmMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmMoveDown.Click
+    Private Sub tsmMoveDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmMoveDown.Click, tsbMoveDown.Click
         NodeSelectedProgramatcally = True
         If Not TreeViewHyDwExplorer.SelectedNode Is Nothing Then
             Dim sDatabasePath As String = GetDataBasePathByLibraryName(mvarCurrentLibraryName)
