@@ -28,6 +28,46 @@ Public Class UpdateLibraryTest
     End Sub
 
     <Fact>
+    Public Sub MapsEachMissingComponentTypeToAnExistingOne()
+        Dim sDataPath As String = Path.Combine(Path.GetTempPath(), "HyDrawUpdate" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDataPath)
+        HyDrawLibraryManager_Utility.My.MySettings.Default.DataPath = sDataPath
+        HyDrawDataMangerTest.CreateDatabase("ComponentData.sql", Path.Combine(sDataPath, "ComponentData.mdb"))
+        Using oConn As New OleDbConnection("Data Source=" & Path.Combine(sDataPath, "ComponentData.mdb"))
+            oConn.Open()
+            Call New OleDbCommand("Insert Into ComponentTypes (ComponentType,ApplicationID) Values ('Valve',2),('Valve',1),('Pump',1)", oConn).ExecuteNonQuery()
+        End Using
+        Dim missingCompTypes As New Collection From {"Check Valve", "Motor Pump"}
+        Dim AssignedCompTypes As New Collection
+        Dim OKEnabled As New List(Of Boolean)
+        Hydraw_UpdateLibrary.AssignComponentType.SetResourceManager(New VestLocalization.ResManager)
+
+        WhenShown(Sub(f)
+                      Dim oGrid As DataGridView = Find(Of DataGridView)(f, "dgvComponentTypes")
+                      For i As Integer = 0 To 1
+                          Dim sType As String = {"Valve", "Pump"}(i)
+                          oGrid.CurrentCell = oGrid.Rows(i).Cells(0)
+                          WhenShown(Sub(s)
+                                        Find(Of ListBox)(s, "ListBoxComponentType").SelectedItem = sType
+                                        Find(Of Button)(s, "ButtonOK").PerformClick()
+                                    End Sub)
+                          Find(Of Button)(f, "BtnAssignCompType").PerformClick()
+                          OKEnabled.Add(Find(Of Button)(f, "butOK").Enabled)
+                      Next
+                      Find(Of Button)(f, "butOK").PerformClick()
+                  End Sub)
+        Assert.True(New Hydraw_UpdateLibrary.AssignComponentType(1).AssignComponentTypes(AssignedCompTypes, 1, missingCompTypes))
+        Assert.Equal({False, True}, OKEnabled)
+        Assert.Equal(2, AssignedCompTypes("Check Valve"))
+        Assert.Equal(3, AssignedCompTypes("Motor Pump"))
+
+        WhenShown(Sub(f) Find(Of Button)(f, "butCancel").PerformClick())
+        Assert.False(New Hydraw_UpdateLibrary.AssignComponentType(1).AssignComponentTypes(AssignedCompTypes, 1, missingCompTypes))
+        Assert.Equal(2, AssignedCompTypes.Count)
+        Directory.Delete(sDataPath, True)
+    End Sub
+
+    <Fact>
     Public Sub ShowsTheDialogForEachServiceException()
         For Each oCase As Object() In {
                 New Object() {New EndpointNotFoundException("no endpoint"), "WebServiceConnectionErrorMsgBox", False},
