@@ -1,14 +1,8 @@
+''' <summary>Shows the message of an exception the service raised.</summary>
 Public Class CydeVik
-    Private Shared mResManager As ResManager
-
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As ResManager)
-        mResManager = oResourceManager
-    End Sub
+    Inherits WebServiceConnectionErrorMsgBox
 
     Public Sub New(ByVal ex As Exception)
-        InitializeComponent()
-        Text = mResManager.GetString("ErrorMsg")
-        butClose.Text = mResManager.GetString("Close")
-        LblMessage.Text = ex.Message
+        MyBase.New("ErrorMsg", ex.Message)
     End Sub
 End Class

@@ -1,14 +1,8 @@
+''' <summary>Tells that the service refused the security of the message.</summary>
 Public Class WebserviceMessageSecurityException
-    Private Shared mResManager As ResManager
-
-    Public Shared Sub SetResourceManager(ByVal oResourceManager As ResManager)
-        mResManager = oResourceManager
-    End Sub
+    Inherits WebServiceConnectionErrorMsgBox
 
     Public Sub New()
-        InitializeComponent()
-        Text = mResManager.GetString("UnableToConnectToCydevikServer")
-        butClose.Text = mResManager.GetString("Close")
-        LblMessage.Text = mResManager.GetString("TheServerCouldNotVerifyTheSecurityOfTheMessage")
+        MyBase.New("UnableToConnectToCydevikServer", mResManager.GetString("TheServerCouldNotVerifyTheSecurityOfTheMessage"))
     End Sub
 End Class
