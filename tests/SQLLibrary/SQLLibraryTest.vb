@@ -94,3 +94,70 @@ Public Class SQLLibraryTest
     End Sub
 
 End Class
+
+''' <summary>
+''' The library jobs of the manager (001) in SQL-library mode: the catalogue, the components and
+''' each library are databases of the server (a folder); the main database also holds the
+''' library tables, which a new library's database copies.
+''' </summary>
+Public Class SQLLibraryManagerTest
+    Inherits RenraRioFixture
+    Implements IDisposable
+
+    Private ReadOnly Server As String = DataPath & "/Server/"
+
+    Public Sub New()
+        Directory.CreateDirectory(Server)
+        File.Copy(DataPath & "/HyDrawGenData.mdb", Server & "HyDrawGenData")
+        HyDrawDataMangerTest.CreateDatabase("SymbolLibraryTemplate.sql", Server & "HyDrawGenData")
+        File.Copy(DataPath & "/ComponentData.mdb", Server & "ComponentData")
+        File.Copy(DataPath & "/Standard/MenuData/Standard.mdb", Server & "Standard")
+        HyDrawLibraryManager_Utility.My.MySettings.Default.UseSQLLibrary = True
+        HyDrawLibraryManager_Utility.My.MySettings.Default.SQLServerName = Server
+    End Sub
+
+    Private Sub DisposeServer() Implements IDisposable.Dispose
+        HyDrawLibraryManager_Utility.My.MySettings.Default.UseSQLLibrary = False
+        Dispose()
+    End Sub
+
+    Private Function Tables(ByVal Database As String) As String
+        Using oConn As New OleDbConnection("Data Source=" & Server & Database)
+            Dim oTable As New DataTable
+            Call New OleDbDataAdapter("Select name From sqlite_master Where type = 'table' And name Not Like 'sqlite%' Order By name", oConn).Fill(oTable)
+            Return String.Join(" ", oTable.Rows.Cast(Of DataRow).Select(Function(r) r(0)))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ALibraryIsAddedRenamedAndDeletedOnTheServer()
+        Open(False, "", False)
+        Assert.Equal("Valves Pumps", String.Join(" ", Tree().Nodes.Cast(Of TreeNode).Select(Function(n) n.Text)))
+        Dim sAdded As String = Nothing, sRenamed As String = Nothing
+        OnDialog(Sub(oDialog)
+                     Dim oName As TextBox = Item(oDialog, "TextBoxLibraryName")
+                     Dim oList As ListBox = Item(oDialog, "ListLibraries")
+                     oName.Text = "Mine"
+                     CType(Item(oDialog, "comboParentLibrary"), ComboBox).Text = "None"
+                     CType(Item(oDialog, "ButtonAddNew"), Button).PerformClick()
+                     sAdded = Tables("Mine")
+                     oList.SelectedItem = "Mine"
+                     oName.Text = "Yours"
+                     Answer(DialogResult.Yes)
+                     CType(Item(oDialog, "ButtonRename"), Button).PerformClick()
+                     sRenamed = String.Join(" ", Directory.GetFiles(Server).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+                     oList.SelectedItem = "Yours"
+                     Answer(DialogResult.Yes)
+                     CType(Item(oDialog, "ButtonDelete"), Button).PerformClick()
+                     oDialog.Close()
+                 End Sub)
+        CType(Item(UI, "butManageLibrary"), Button).PerformClick()
+        Assert.Equal("Applications Libraries MenuItems Symbols", sAdded)
+        Assert.Equal("ComponentData HyDrawGenData Standard Yours", sRenamed)
+        Assert.False(File.Exists(Server & "Yours"))
+        Dim oCatalogue As New CLibraryList
+        Assert.Equal({"Standard", "SubSys"}, Enumerable.Range(0, oCatalogue.GetCount).Select(Function(i) oCatalogue.GetLibraryName(i)))
+        Assert.Empty(Unanswered)
+    End Sub
+
+End Class
