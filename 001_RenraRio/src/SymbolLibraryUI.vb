@@ -262,6 +262,8 @@ Partial Public Class SymbolLibraryUI
         End If
         SplitContainerListView.SplitterWidth = 7
         SplitContainerLinkedModels.SplitterWidth = 7
+        ' Mono's autoscaling squeezes the linked models to 25 px; they get back their designed share.
+        SplitContainerListView.SplitterDistance = SplitContainerListView.Width * 329 \ 716
     End Sub
 
     Private Sub CreateNewFolder(sender As Object, e As System.EventArgs) Handles tsbCreateNewFolder.Click, tsmAddNewFolder.Click
