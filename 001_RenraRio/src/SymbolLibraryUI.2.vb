@@ -517,6 +517,7 @@ Partial Public Class SymbolLibraryUI
             ' The format name "CopieData" must match the name read in tsmPastAllLink_Click. An
             ' empty result leaves the clipboard as it was.
             Clipboard.SetData("CopieData", dt)
+            tsmPaste.Enabled = True
         End If
         oComponent.Dispose()
         oComponent = Nothing

@@ -1207,7 +1207,6 @@ Partial Class SymbolLibraryUI
         Me.tsmCopyAllLink.Name = "tsmCopyAllLink"
         Me.tsmCopyAllLink.Size = New System.Drawing.Size(212, 22)
         Me.tsmCopyAllLink.Text = "Copy All Link"
-        Me.tsmCopyAllLink.Visible = False
         '
         'tsmPaste
         '
@@ -1215,7 +1214,6 @@ Partial Class SymbolLibraryUI
         Me.tsmPaste.Name = "tsmPaste"
         Me.tsmPaste.Size = New System.Drawing.Size(212, 22)
         Me.tsmPaste.Text = "Paste All Link"
-        Me.tsmPaste.Visible = False
         '
         'tsmDeleteLink
         '

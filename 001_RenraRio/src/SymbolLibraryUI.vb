@@ -111,6 +111,7 @@ Partial Public Class SymbolLibraryUI
                 Me.TsmCopySymbl.Enabled = True : Me.TsmCutSymbl.Enabled = True : tsbEditSymbolProp.Enabled = True : tsbDeleteSymbol.Enabled = True
             End If
             MultiplSymblSelectd = If(ListViewHyDwExplorer.SelectedItems.Count > 1, True, False)
+            tsmCopyAllLink.Enabled = True
             ' The list's click handler loads the linked models of the selection.
             ListViewHyDwExplorer_Click(Nothing, Nothing)
         End If
