@@ -56,7 +56,7 @@ Partial Public Class SymbolLibraryUI
                     Next
                     ListViewHyDwExplorer.EndUpdate()
             End Select
-        ElseIf e.KeyCode = Keys.Delete Then
+        ElseIf e.KeyCode = Keys.Delete AndAlso tsbDeleteSymbol.Enabled Then
             ' The delete handler does not use its arguments.
             tsbDeleteSymbol_Click(tsmDeleteSymbol, Nothing)
         ElseIf e.KeyCode = Keys.Escape Then
@@ -291,6 +291,7 @@ Partial Public Class SymbolLibraryUI
 
     Private Sub RenameFolder(sender As Object, e As System.EventArgs) Handles tsbRenameFolder.Click, tsmRenameFolder.Click
         FEditUserMenuItem.SetResourceManager(oResManager)
+        If TreeViewHyDwExplorer.SelectedNode Is Nothing Then Exit Sub
         Dim oForm As New FEditUserMenuItem(TreeViewHyDwExplorer.SelectedNode.Text)
         If TreeViewHyDwExplorer.SelectedNode IsNot Nothing Then
             oForm.NodeID = CInt(TreeViewHyDwExplorer.SelectedNode.Tag)
