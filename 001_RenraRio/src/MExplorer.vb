@@ -19,7 +19,9 @@ Public Module MExplorer
         Dim bEditSymbols As Boolean = Args.Length > 0 AndAlso CBool(Args(0))
         Dim sSelectedLibrary As String = If(Args.Length > 1, Args(1), String.Empty)
         Dim bIsSubSystem As Boolean = Args.Length > 2 AndAlso CBool(Args(2))
-        Application.Run(New ComponentLibraryManager(bEditSymbols, sSelectedLibrary, bIsSubSystem))
+        ' Shown as the host's dialog: under Mono, Application.Run would keep running after the window
+        ' closes, since the model editor's DoEvents, disposed after the window, takes its quit message.
+        Call New ComponentLibraryManager(bEditSymbols, sSelectedLibrary, bIsSubSystem).ShowDialog()
     End Sub
 
     ''' <summary>The full path of the library's database file.</summary>
