@@ -15,8 +15,7 @@ Public Class SymbolSearchTest
                "Update Symbols Set DateModified='2026-03-02 15:30:00',ComponentTypeID=1 Where DrawingName='V2';" &
                "Update Symbols Set DateModified='2026-03-03 09:00:00',ComponentTypeID=2 Where DrawingName='V3'")
         Open(False, "", False)
-        Dim oOptions As Button = Item(UI, "ExColButtonDisplayProp")
-        oOptions.PerformClick()
+        CType(Item(UI, "ExColButtonDisplayProp"), Button).PerformClick()
     End Sub
 
     ''' <summary>Sets the criteria (Nothing leaves one as it is), clicks Search and gives the symbols shown; with Answered, the message box it shows is answered and kept in Message.</summary>
@@ -32,9 +31,9 @@ Public Class SymbolSearchTest
         If Description IsNot Nothing Then CType(Item(UI, "txtModelDescription"), TextBox).Text = Description
         Message = Nothing
         If Answered Then OnDialog(Sub(f)
-                     Message = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
-                     f.DialogResult = DialogResult.OK
-                 End Sub)
+                                      Message = CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f))
+                                      f.DialogResult = DialogResult.OK
+                                  End Sub)
         CType(Item(UI, "btnSearch"), Button).PerformClick()
         Return Symbols()
     End Function
