@@ -56,7 +56,7 @@ Partial Public Class SymbolLibraryUI
                     Next
                     ListViewHyDwExplorer.EndUpdate()
             End Select
-        ElseIf e.KeyCode = Keys.Delete Then
+        ElseIf e.KeyCode = Keys.Delete AndAlso tsbDeleteSymbol.Enabled Then
             ' The delete handler does not use its arguments.
             tsbDeleteSymbol_Click(tsmDeleteSymbol, Nothing)
         ElseIf e.KeyCode = Keys.Escape Then
@@ -111,6 +111,7 @@ Partial Public Class SymbolLibraryUI
                 Me.TsmCopySymbl.Enabled = True : Me.TsmCutSymbl.Enabled = True : tsbEditSymbolProp.Enabled = True : tsbDeleteSymbol.Enabled = True
             End If
             MultiplSymblSelectd = If(ListViewHyDwExplorer.SelectedItems.Count > 1, True, False)
+            tsmCopyAllLink.Enabled = True
             ' The list's click handler loads the linked models of the selection.
             ListViewHyDwExplorer_Click(Nothing, Nothing)
         End If
@@ -262,6 +263,8 @@ Partial Public Class SymbolLibraryUI
         End If
         SplitContainerListView.SplitterWidth = 7
         SplitContainerLinkedModels.SplitterWidth = 7
+        ' Mono's autoscaling squeezes the linked models to 25 px; they get back their designed share.
+        SplitContainerListView.SplitterDistance = SplitContainerListView.Width * 329 \ 716
     End Sub
 
     Private Sub CreateNewFolder(sender As Object, e As System.EventArgs) Handles tsbCreateNewFolder.Click, tsmAddNewFolder.Click
@@ -288,6 +291,7 @@ Partial Public Class SymbolLibraryUI
 
     Private Sub RenameFolder(sender As Object, e As System.EventArgs) Handles tsbRenameFolder.Click, tsmRenameFolder.Click
         FEditUserMenuItem.SetResourceManager(oResManager)
+        If TreeViewHyDwExplorer.SelectedNode Is Nothing Then Exit Sub
         Dim oForm As New FEditUserMenuItem(TreeViewHyDwExplorer.SelectedNode.Text)
         If TreeViewHyDwExplorer.SelectedNode IsNot Nothing Then
             oForm.NodeID = CInt(TreeViewHyDwExplorer.SelectedNode.Tag)
