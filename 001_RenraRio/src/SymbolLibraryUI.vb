@@ -684,6 +684,10 @@ Partial Public Class SymbolLibraryUI
     ''' </summary>
     Private Sub ShowSymbols(ByVal dtSymbols As DataTable, ByVal MaxCount As Integer)
         Dim sSymbolsFolder As String = GetSymbolLibraryPathByLibraryName(mvarCurrentLibraryName)
+        ' The position sorter is taken off while the list fills: Mono sorts the new items by their
+        ' changing positions at EndUpdate and mixes them up.
+        Dim oSorter As IComparer = ListViewHyDwExplorer.ListViewItemSorter
+        ListViewHyDwExplorer.ListViewItemSorter = Nothing
         ListViewHyDwExplorer.BeginUpdate()
         ListViewHyDwExplorer.Clear()
         ListViewHyDwExplorer.LargeImageList = New ImageList With {.ColorDepth = ColorDepth.Depth32Bit, .ImageSize = New Size(64, 64)}
@@ -694,6 +698,7 @@ Partial Public Class SymbolLibraryUI
             ListViewHyDwExplorer.Items.Add(CStr(oRow("DrawingName")), ListViewHyDwExplorer.Items.Count).Tag = sGif
         Next
         ListViewHyDwExplorer.EndUpdate()
+        ListViewHyDwExplorer.ListViewItemSorter = oSorter
     End Sub
 
     ''' <summary>Lists the models linked to the symbol (under the parent library when there is one) and keeps its path in the grid's Tag.</summary>

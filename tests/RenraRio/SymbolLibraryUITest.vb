@@ -45,6 +45,14 @@ Public Class SymbolLibraryUITest
         Assert.True(File.Exists(CStr(List.Items(0).Tag)))
         ClickFolder("Valves\Check valves")
         Assert.Equal("C1", Symbols())
+        Dim oList As New CLibraryList
+        Using oLib As New LibrariesData(oList.GetDatatPathByLibraryID(oList.GetLibraryIDByName("Standard")))
+            For i As Integer = 2 To 20
+                oLib.AddNewSymbolData("P" & i, 2, "", 1, 0, False, Now, Now, i)
+            Next
+        End Using
+        ClickFolder("Pumps")
+        Assert.Equal(String.Join(" ", Enumerable.Range(1, 20).Select(Function(i) "P" & i)), Symbols())
     End Sub
 
     <Fact>
