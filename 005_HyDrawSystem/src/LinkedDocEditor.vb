@@ -12,7 +12,9 @@ Public Class LinkedDocEditor
     End Function
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
-        Process.Start(CType(value, LinkedDocument).FullFileName)
+        Dim sFile As String = CType(value, LinkedDocument).FullFileName
+        ' Mono runs a data file itself rather than its associated program: hand it to xdg-open there.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", """" & sFile.Replace("\", "/") & """") Else Process.Start(sFile)
         Return value
     End Function
 End Class

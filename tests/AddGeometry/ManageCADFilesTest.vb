@@ -56,6 +56,26 @@ Public Class ManageCADFilesTest
     End Sub
 
     <Fact>
+    Public Sub OpensAFileWithTheDesktopsProgram()
+        ' xdg-open hands a file of no known type to $BROWSER: a script that writes down what it was given
+        Dim sOpener As String = Path.Combine(sDir, "opener.sh"), sOpened As String = Path.Combine(sDir, "opened.txt")
+        File.WriteAllText(sOpener, "#!/bin/sh" & vbLf & "echo ""$1"" > '" & sOpened & "'" & vbLf)
+        Diagnostics.Process.Start("chmod", "+x """ & sOpener & """").WaitForExit()
+        Environment.SetEnvironmentVariable("BROWSER", sOpener)
+        Using oForm = Shown(New AG.fManageCADFiles)
+            Dim oRow As DataGridViewRow = Grid(oForm).Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("FileName").Value = "Valve.dwg")
+            Dim oClick As New DataGridViewCellEventArgs(Grid(oForm).Columns("OpenFile").Index, oRow.Index)
+            GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Grid(oForm), {oClick})
+            For i As Integer = 1 To 50
+                If File.Exists(sOpened) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            CheckDialogs()
+        End Using
+        Assert.Equal(Path.Combine(RootOf(), "Valves", "Valve.dwg"), File.ReadAllText(sOpened).Trim())
+    End Sub
+
+    <Fact>
     Public Sub AddsFilesFromTheManager()
         Using oForm = Shown(New AG.fManageCADFiles)
             WhenShown("AddGeometryForm", Sub(oAdd)
