@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class EditComponentType
 
-    Private Shared oResManager As VestLocalization.ResManager
+    Protected Shared oResManager As VestLocalization.ResManager
     Private mvarFolderID As Integer
     Private mvarDatabasePath As String
 
@@ -22,38 +22,38 @@ Public Class EditComponentType
     End Sub
 
     ''' <summary>
-    ''' Lists the component types of the application of the folder's first symbol, selecting
-    ''' that symbol's type; an empty folder has none to set.
+    ''' Lists the component types of the application of the first symbol to set, selecting
+    ''' that symbol's type; with no symbol there is none to set.
     ''' </summary>
     Private Sub EditComponentType_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim oLibData As New LibrariesData(mvarDatabasePath)
-        Dim oSymbols As DataTable = oLibData.GetSymbolListForNodeID(mvarFolderID)
+        Dim oSymbols As DataTable = GetSymbols(oLibData)
         oLibData.Dispose()
-        If oSymbols.Rows.Count > 0 Then
-            FillComponentTypes(ComboComponentType, CInt(oSymbols.Rows(0)("ApplicationID")), CInt(oSymbols.Rows(0)("ComponentTypeID")))
-        End If
+        If oSymbols.Rows.Count = 0 Then Exit Sub
+        Dim oCompData As New ComponentData("", Nothing, 0)
+        Dim oTypes As DataTable = oCompData.GetComponentTypes(CInt(oSymbols.Rows(0)("ApplicationID")))
+        oCompData.Dispose()
+        ComboComponentType.DisplayMember = "ComponentType"
+        ComboComponentType.ValueMember = "ComponentTypeID"
+        ComboComponentType.DataSource = oTypes
+        For i As Integer = 0 To oTypes.Rows.Count - 1
+            If CInt(oTypes.Rows(i)("ComponentTypeID")) = CInt(oSymbols.Rows(0)("ComponentTypeID")) Then ComboComponentType.SelectedIndex = i
+        Next
     End Sub
 
-    ''' <summary>
-    ''' Fills a combo with the component types of an application and selects the type
-    ''' ComponentTypeID.
-    ''' </summary>
-    Friend Shared Sub FillComponentTypes(ByVal oCombo As ComboBox, ByVal ApplicationID As Integer, ByVal ComponentTypeID As Integer)
-        Dim oCompData As New ComponentData("", Nothing, 0)
-        Dim oTypes As DataTable = oCompData.GetComponentTypes(ApplicationID)
-        oCompData.Dispose()
-        oCombo.DisplayMember = "ComponentType"
-        oCombo.ValueMember = "ComponentTypeID"
-        oCombo.DataSource = oTypes
-        For i As Integer = 0 To oTypes.Rows.Count - 1
-            If CInt(oTypes.Rows(i)("ComponentTypeID")) = ComponentTypeID Then oCombo.SelectedIndex = i
-        Next
+    ''' <summary>The symbols whose type is set: those of the folder.</summary>
+    Protected Overridable Function GetSymbols(ByVal oLibData As LibrariesData) As DataTable
+        Return oLibData.GetSymbolListForNodeID(mvarFolderID)
+    End Function
+
+    Protected Overridable Sub SetComponentType(ByVal oLibData As LibrariesData, ByVal ComponentTypeID As Integer)
+        oLibData.UpdateFolderComponentType(mvarFolderID, ComponentTypeID)
     End Sub
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOK.Click
         If ComboComponentType.SelectedValue IsNot Nothing Then
             Dim oLibData As New LibrariesData(mvarDatabasePath)
-            oLibData.UpdateFolderComponentType(mvarFolderID, CInt(ComboComponentType.SelectedValue))
+            SetComponentType(oLibData, CInt(ComboComponentType.SelectedValue))
             oLibData.Dispose()
         End If
         Me.DialogResult = DialogResult.OK

@@ -1,34 +1,23 @@
 ''' <summary>
-''' Renames the folder NodeID of the library file to the name typed in TextBoxName.
+''' Renames the folder NodeID of the library file to the name typed in TextBoxName: the new-folder
+''' dialog FNewUserMenuItem with the folder's current name.
 ''' </summary>
 Public Class FEditUserMenuItem
-
-    Private Shared oResManager As VestLocalization.ResManager
-    Public NodeID As Integer = 0
-    Public ParentNodeID As Integer = 0
-    Public LibraryName As String = String.Empty
+    Inherits FNewUserMenuItem
 
     Public Sub New(ByVal CurrentName As String)
-        InitializeComponent()
-        oResManager.UpdateFromResourceFile(Me.Controls, Me.Text)
+        Me.Text = oResManager.GetString("RenameFolder")
         TextBoxName.Text = CurrentName
     End Sub
 
-    Public Shared Sub SetResourceManager(ByVal oResMgr As VestLocalization.ResManager)
-        oResManager = oResMgr
-    End Sub
+    Public ReadOnly Property TextBoxName() As TextBox
+        Get
+            Return TextBoxNodeName
+        End Get
+    End Property
 
-    Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonOK.Click
-        If TextBoxName.Text.Trim = String.Empty Then
-            MsgBox(oResManager.GetString("EnterFolderName"), MsgBoxStyle.OkOnly, Me.Text)
-            Exit Sub
-        End If
-        TextBoxName.Text = TextBoxName.Text.Trim
-        Dim oLibraries As New CLibraryList
-        Dim oLibData As New LibrariesData(oLibraries.GetDatatPathByLibraryID(oLibraries.GetLibraryIDByName(LibraryName)))
+    Protected Overrides Sub SaveFolder(ByVal oLibData As LibrariesData)
         oLibData.RenameMenuItem(NodeID, TextBoxName.Text)
-        oLibData.Dispose()
-        Me.DialogResult = DialogResult.OK
     End Sub
 
 End Class

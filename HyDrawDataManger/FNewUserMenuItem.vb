@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class FNewUserMenuItem
 
-    Private Shared oResManager As VestLocalization.ResManager
+    Protected Shared oResManager As VestLocalization.ResManager
     Public ParentNodeID As Integer = 0
     Public LibraryName As String = String.Empty
     Public NodeID As Integer = 0
@@ -26,9 +26,13 @@ Public Class FNewUserMenuItem
         TextBoxNodeName.Text = TextBoxNodeName.Text.Trim
         Dim oLibraries As New CLibraryList
         Dim oLibData As New LibrariesData(oLibraries.GetDatatPathByLibraryID(oLibraries.GetLibraryIDByName(LibraryName)))
-        NodeID = oLibData.AddMenuItem(TextBoxNodeName.Text, ParentNodeID)
+        SaveFolder(oLibData)
         oLibData.Dispose()
         Me.DialogResult = DialogResult.OK
+    End Sub
+
+    Protected Overridable Sub SaveFolder(ByVal oLibData As LibrariesData)
+        NodeID = oLibData.AddMenuItem(TextBoxNodeName.Text, ParentNodeID)
     End Sub
 
 End Class
