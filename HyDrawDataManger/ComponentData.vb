@@ -7,7 +7,9 @@ Public Class ComponentData
 
     Private Const DataBaseName As String = "ComponentData"
     ''' <summary>The columns of a model as listed: ID, code, description, manufacturer.</summary>
-    Private Const ModelSelect As String = "Select Models.ModelCodeID,ModelCode,Description,Manufacturer From Models Left Join Manufacturers On Models.ManufacturerID=Manufacturers.ManufacturerID"
+    Private Const ModelColumns As String = "Models.ModelCodeID,ModelCode,Description,Manufacturer"
+    Private Const ModelsFrom As String = " From Models Left Join Manufacturers On Models.ManufacturerID=Manufacturers.ManufacturerID"
+    Private Const ModelSelect As String = "Select " & ModelColumns & ModelsFrom
 
     ''' <param name="DataFolder">Folder of ComponentData.mdb; empty for CUtility.DataPath</param>
     Public Sub New(Optional ByVal DataFolder As String = "", Optional ByVal HydrawUtility As Object = Nothing, Optional ByVal showMsg As Short = 0)
@@ -100,14 +102,7 @@ Public Class ComponentData
     ''' name. Returns the new model's ID, or 0 when it could not be added.
     ''' </summary>
     Public Function AddNewModel(ByVal ComponentTypeID As Integer, ByVal ModelCode As String, ByVal Description As String, ByVal Manufacturer As String, Optional ByVal PropertyValues As Dictionary(Of String, String) = Nothing) As Integer
-        Dim ManufacturerID As Integer = 0
-        If Manufacturer.Trim <> String.Empty Then
-            If CInt(GetScalar("Select Count(*) From Manufacturers Where Manufacturer=?", Manufacturer)) = 0 Then
-                TransactedCommandExicuteNonQuery("Insert Into Manufacturers (Manufacturer) Values(?)", Manufacturer)
-            End If
-            ManufacturerID = CInt(GetScalar("Select ManufacturerID From Manufacturers Where Manufacturer=?", Manufacturer))
-        End If
-        If Not TransactedCommandExicuteNonQuery("Insert Into Models (ModelCode,Description,ManufacturerID,ComponentTypeID) Values(?,?,?,?)", ModelCode, Description, ManufacturerID, ComponentTypeID) Then Return 0
+        If Not TransactedCommandExicuteNonQuery("Insert Into Models (ModelCode,Description,ManufacturerID,ComponentTypeID) Values(?,?,?,?)", ModelCode, Description, GetManufacturerID(Manufacturer), ComponentTypeID) Then Return 0
         Dim ModelCodeID As Integer = CInt(GetScalar("Select Max(ModelCodeID) From Models"))
         If PropertyValues IsNot Nothing Then
             For Each oValue As KeyValuePair(Of String, String) In PropertyValues
@@ -115,6 +110,26 @@ Public Class ComponentData
             Next
         End If
         Return ModelCodeID
+    End Function
+
+    ''' <summary>The model of a code with its component type (ModelCodeID, ModelCode, Description, Manufacturer, ComponentTypeID); no row when unknown.</summary>
+    Public Function GetModel(ByVal ModelCode As String) As DataTable
+        Return FillDataTable("Select " & ModelColumns & ",ComponentTypeID" & ModelsFrom & " Where ModelCode=?", "Models", ModelCode)
+    End Function
+
+    ''' <summary>Sets a model's code, description and manufacturer (added when new); False when there is no such model.</summary>
+    Public Function UpdateModel(ByVal ModelCodeID As Integer, ByVal ModelCode As String, ByVal Description As String, ByVal Manufacturer As String) As Boolean
+        If CInt(GetScalar("Select Count(*) From Models Where ModelCodeID=?", ModelCodeID)) = 0 Then Return False
+        Return TransactedCommandExicuteNonQuery("Update Models Set ModelCode=?,Description=?,ManufacturerID=? Where ModelCodeID=?", ModelCode, Description, GetManufacturerID(Manufacturer), ModelCodeID)
+    End Function
+
+    ''' <summary>The ID of a manufacturer, added when new; 0 for none.</summary>
+    Private Function GetManufacturerID(ByVal Manufacturer As String) As Integer
+        If Manufacturer.Trim = String.Empty Then Return 0
+        If CInt(GetScalar("Select Count(*) From Manufacturers Where Manufacturer=?", Manufacturer)) = 0 Then
+            TransactedCommandExicuteNonQuery("Insert Into Manufacturers (Manufacturer) Values(?)", Manufacturer)
+        End If
+        Return CInt(GetScalar("Select ManufacturerID From Manufacturers Where Manufacturer=?", Manufacturer))
     End Function
 
     ''' <summary>The manufacturers that have models: column 0 the ID, column 1 the name.</summary>

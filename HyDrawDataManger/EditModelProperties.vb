@@ -54,7 +54,7 @@ Public Class EditModelProperties
 
     Public Sub ShowModelProperties(ByVal ModelCode As String)
         Dim oCompData As New ComponentData("", Nothing, 0)
-        Dim oModel As DataTable = GetModel(oCompData, ModelCode)
+        Dim oModel As DataTable = oCompData.GetModel(ModelCode)
         If oModel.Rows.Count = 0 Then
             oCompData.Dispose()
             Clear()
@@ -107,7 +107,7 @@ Public Class EditModelProperties
         Dim oCompData As New ComponentData("", Nothing, 0)
         Dim bSaved As Boolean = False
         If IsModelCodeValid(oCompData, ModelCodeID, ShowPromptForRequiredData) Then
-            bSaved = UpdateModel(oCompData, ModelCodeID, mProperties("ModelCode").Value, mProperties("Description").Value, mProperties("Manufacturer").Value)
+            bSaved = oCompData.UpdateModel(ModelCodeID, mProperties("ModelCode").Value, mProperties("Description").Value, mProperties("Manufacturer").Value)
             For Each oValue As KeyValuePair(Of String, String) In GetPropertyValues()
                 bSaved = bSaved And oCompData.UpdatePropertyValue(oValue.Key, ModelCodeID, oValue.Value)
             Next
@@ -133,9 +133,10 @@ Public Class EditModelProperties
     Private Function IsModelCodeValid(ByVal oCompData As ComponentData, ByVal ModelCodeID As Integer, ByVal ShowPrompt As Boolean) As Boolean
         Dim sMessage As String = String.Empty
         Dim sModelCode As String = mProperties("ModelCode").Value
+        Dim iOwnerID As Integer = oCompData.getModelCodeIDbyModelCode(sModelCode)
         If sModelCode = String.Empty Then
             sMessage = "EnterTheModelCode"
-        ElseIf oCompData.getModelCodeIDbyModelCode(sModelCode) <> 0 And oCompData.getModelCodeIDbyModelCode(sModelCode) <> ModelCodeID Then
+        ElseIf iOwnerID <> 0 And iOwnerID <> ModelCodeID Then
             sMessage = "ModelCodeAlreadyExistsEnterADifferentCode"
         End If
         If sMessage <> String.Empty And ShowPrompt Then MsgBox(oResManager.GetString(sMessage), MsgBoxStyle.OkOnly)
@@ -149,35 +150,6 @@ Public Class EditModelProperties
             If Array.IndexOf(ModelColumns, mProperties(i).InternalName) < 0 Then oValues.Add(mProperties(i).InternalName, mProperties(i).Value)
         Next
         Return oValues
-    End Function
-
-    ''' <summary>The Models row of a model code (ModelCodeID, ModelCode, Description, Manufacturer, ComponentTypeID).</summary>
-    Private Function GetModel(ByVal oCompData As ComponentData, ByVal ModelCode As String) As DataTable
-        Dim oTable As New DataTable("Models")
-        Dim oCmd As New OleDbCommand("Select ModelCodeID,ModelCode,Description,Manufacturer,ComponentTypeID From Models Left Join Manufacturers On Models.ManufacturerID=Manufacturers.ManufacturerID Where ModelCode=?", oCompData.oConn)
-        oCmd.Parameters.Add(New OleDbParameter("?", ModelCode))
-        Using oAdapter As New OleDbDataAdapter(oCmd)
-            oAdapter.Fill(oTable)
-        End Using
-        Return oTable
-    End Function
-
-    ''' <summary>Sets a model's code, description and manufacturer (added when new).</summary>
-    Private Function UpdateModel(ByVal oCompData As ComponentData, ByVal ModelCodeID As Integer, ByVal ModelCode As String, ByVal Description As String, ByVal Manufacturer As String) As Boolean
-        Dim oCmd As New OleDbCommand("Select ManufacturerID From Manufacturers Where Manufacturer=?", oCompData.oConn)
-        oCmd.Parameters.Add(New OleDbParameter("?", Manufacturer))
-        Dim ManufacturerID As Object = oCmd.ExecuteScalar()
-        If ManufacturerID Is Nothing And Manufacturer <> String.Empty Then
-            oCmd.CommandText = "Insert Into Manufacturers (Manufacturer) Values(?)"
-            oCmd.ExecuteNonQuery()
-            oCmd.CommandText = "Select Max(ManufacturerID) From Manufacturers"
-            ManufacturerID = oCmd.ExecuteScalar()
-        End If
-        oCmd = New OleDbCommand("Update Models Set ModelCode=?,Description=?,ManufacturerID=? Where ModelCodeID=?", oCompData.oConn)
-        For Each oValue As Object In New Object() {ModelCode, Description, If(ManufacturerID, 0), ModelCodeID}
-            oCmd.Parameters.Add(New OleDbParameter("?", oValue))
-        Next
-        Return oCmd.ExecuteNonQuery() = 1
     End Function
 
 End Class
