@@ -196,7 +196,7 @@ Public MustInherit Class CDataManger
         Return oValue
     End Function
 
-    ''' <summary>Runs each statement in one transaction; all are rolled back when one fails.</summary>
+    ''' <summary>Runs the statement in a transaction, rolled back when it fails; False then.</summary>
     Protected Function TransactedCommandExicuteNonQuery(ByVal sqlCommandText As String, ByVal ParamArray Values() As Object) As Boolean
         Dim oTrans As OleDbTransaction = oConn.BeginTransaction
         Try

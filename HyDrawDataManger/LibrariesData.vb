@@ -66,10 +66,12 @@ Public Class LibrariesData
     ''' </summary>
     Public Function DeleteFolderAndSymbol(ByVal FolderID As Integer, ByVal LibraryPath As String, ByVal LibraryName As String) As Boolean
         Dim oLibraries As New CLibraryList
+        Dim LibraryID As Integer = oLibraries.GetLibraryIDByName(LibraryName)
+        Dim bOwnsFiles As Boolean = oLibraries.BasLibraryIDByInternalName(LibraryName) = 0
         Dim oComponentData As New ComponentData
         For Each oRow As DataRow In GetSymbolListForNodeID(FolderID).Rows
-            oComponentData.DeleteModelCodeSymbolLink(oRow("DrawingName").ToString, oLibraries.GetLibraryIDByName(LibraryName))
-            If oLibraries.BasLibraryIDByInternalName(LibraryName) = 0 Then
+            oComponentData.DeleteModelCodeSymbolLink(oRow("DrawingName").ToString, LibraryID)
+            If bOwnsFiles Then
                 For Each Extension As String In {"gif", "dwg", "vss"}
                     Dim FileName As String = SymbolFilePath(LibraryPath, oRow("Path").ToString, oRow("DrawingName").ToString, Extension)
                     If File.Exists(FileName) Then File.Delete(FileName)
@@ -150,9 +152,14 @@ Public Class LibrariesData
     ''' <summary>Deletes the symbols not named in the DrawingName column of KeepSymbols.</summary>
     Public Sub DeleteSymbolNamesExcept(ByVal KeepSymbols As DataTable)
         For Each oRow As DataRow In GetAllSymbols().Rows
-            If KeepSymbols.Select("DrawingName='" & oRow("DrawingName").ToString.Replace("'", "''") & "'").Length = 0 Then DeleteSymbolDrawingName(oRow("DrawingName"))
+            If Not IsListed(KeepSymbols, oRow("DrawingName").ToString) Then DeleteSymbolDrawingName(oRow("DrawingName"))
         Next
     End Sub
+
+    ''' <summary>True when a row of the table has this DrawingName.</summary>
+    Private Shared Function IsListed(ByVal oTable As DataTable, ByVal DrawingName As String) As Boolean
+        Return oTable.Select("DrawingName='" & DrawingName.Replace("'", "''") & "'").Length > 0
+    End Function
 
     Public Function UpdateSymbolFolder(ByVal DrawingName As String, ByVal FolderID As String) As Boolean
         Return TransactedCommandExicuteNonQuery("Update Symbols Set MenuID=? Where DrawingName=?", CInt(FolderID), DrawingName)
@@ -186,7 +193,7 @@ Public Class LibrariesData
         End If
         If oTable IsNot Nothing AndAlso Models IsNot Nothing Then
             For Each oRow As DataRow In oTable.Select()
-                If Models.Select("DrawingName='" & oRow("DrawingName").ToString.Replace("'", "''") & "'").Length = 0 Then oTable.Rows.Remove(oRow)
+                If Not IsListed(Models, oRow("DrawingName").ToString) Then oTable.Rows.Remove(oRow)
             Next
         End If
         Return oTable
