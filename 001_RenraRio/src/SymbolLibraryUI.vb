@@ -705,7 +705,7 @@ Partial Public Class SymbolLibraryUI
     Private Sub PopulateLinkedModelsData(ByVal SymbolPath As String)
         Dim libid As Integer = If(mvarParentLibraryID > 0, mvarParentLibraryID, mvarCurrentLibraryID)
         Dim oCompData As New ComponentData
-        Dim dtModels As DataTable = oCompData.GetModelDataLinkedToSymbol(oUtility.GetFileNameWithOutExt(SymbolPath), libid)
+        Dim dtModels As DataTable = oCompData.GetModelDataLinkedToSymbol(SymbolPath, libid)
         oCompData.Dispose()
         mvarUpdatingLinkedModelList = True
         dgvLinkedModels.DataSource = dtModels.DefaultView.ToTable(False, "ModelCode", "Description", "Manufacturer")

@@ -733,8 +733,7 @@ Public Partial Class fManageCADFiles
             Dim filePath As String = DGVSearchResults.Rows(e.RowIndex).Cells(rootColumn.Index).Value & "\" & folderName & "\" & fileName
             If filePath <> String.Empty Then
                 Try
-                    ' Mono runs a data file itself rather than its associated program: hand it to xdg-open there.
-                    If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", """" & filePath.Replace("\", "/") & """") Else System.Diagnostics.Process.Start(filePath)
+                    HyDrawSystem.LinkedDocEditor.OpenFile(filePath)
                 Catch ex As System.Exception
 
                     MsgBox(ex.Message, MsgBoxStyle.OkOnly, "HyDraw Library Manager")

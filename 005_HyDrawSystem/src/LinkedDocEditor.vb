@@ -12,9 +12,15 @@ Public Class LinkedDocEditor
     End Function
 
     Public Overrides Function EditValue(ByVal context As ITypeDescriptorContext, ByVal provider As IServiceProvider, ByVal value As Object) As Object
-        Dim sFile As String = CType(value, LinkedDocument).FullFileName
-        ' Mono runs a data file itself rather than its associated program: hand it to xdg-open there.
-        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", """" & sFile.Replace("\", "/") & """") Else Process.Start(sFile)
+        OpenFile(CType(value, LinkedDocument).FullFileName)
         Return value
     End Function
+
+    ''' <summary>
+    ''' Opens a file with its associated program. Mono runs a data file itself rather than its
+    ''' program: there the file goes to xdg-open.
+    ''' </summary>
+    Public Shared Sub OpenFile(ByVal FileName As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Process.Start("xdg-open", """" & FileName.Replace("\", "/") & """") Else Process.Start(FileName)
+    End Sub
 End Class
