@@ -60,8 +60,10 @@ Partial Public Class SymbolLibraryUI
                     Dim p_sourceName As String = oUtility.GetFileName(ChildItem.Tag)
                     p_sourceName = oUtility.GetFileNameWithOutExt(p_sourceName)
                     oLibData.UpdateSymbolFolder(p_sourceName, strFolderName)
-                    ListViewHyDwExplorer.Items.Remove(ChildItem)
-                    ' Blocks the UI thread for 100 ms after the symbol is removed from the list.
+                    ' The folder shown (DragOver already showed the one under the mouse) is shown
+                    ' again with the move.
+                    ViewPageDetails(mvarTreeNodeID)
+                    ' Blocks the UI thread for 100 ms after the list is shown again.
                     Call Threading.Thread.Sleep(100)
                 ElseIf Not ChildNode Is Nothing Then
                     ' Dropping a folder onto itself does nothing.

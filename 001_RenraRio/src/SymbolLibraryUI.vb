@@ -474,6 +474,9 @@ Partial Public Class SymbolLibraryUI
                 ' per item.
                 ListViewHyDwExplorer.BeginUpdate()
                 For Each oItem In ListViewHyDwExplorer.SelectedItems
+                    ' The item's place is looked up after the removals before it: under Mono, Index
+                    ' is not updated while updates are suspended.
+                    Dim iIndex As Integer = ListViewHyDwExplorer.Items.IndexOf(oItem)
                     Dim fileName As String = CStr(oItem.Tag)
                     ' The item Tag holds the .gif preview path; the .vss and .dwg drawing paths
                     ' are derived from it by text replacement.
@@ -505,8 +508,8 @@ Partial Public Class SymbolLibraryUI
 
                     ' The image cache is only touched while a cut is pending (cutSymbol = 1).
                     If Me.cutSymbol = 1 AndAlso Me.itemImgIndxNImg IsNot Nothing AndAlso Me.itemImgIndxNImg.Count > 0 Then
-                        If itemImgIndxNImg.ContainsKey(oItem.Index) Then
-                            itemImgIndxNImg.Remove(oItem.Index)
+                        If itemImgIndxNImg.ContainsKey(iIndex) Then
+                            itemImgIndxNImg.Remove(iIndex)
                         End If
                     End If
                     If Me.dwgsList IsNot Nothing AndAlso Me.dwgsList.Contains(symbolDrawingName) Then
@@ -519,13 +522,13 @@ Partial Public Class SymbolLibraryUI
                     ' LargeImageList. Removing one image shifts every later image down by one, so
                     ' later items are decremented first. For example, deleting index 2 of 5 moves
                     ' items 3 and 4 to images 2 and 3.
-                    For indx As Integer = oItem.Index + 1 To ListViewHyDwExplorer.Items.Count - 1
+                    For indx As Integer = iIndex + 1 To ListViewHyDwExplorer.Items.Count - 1
                         ListViewHyDwExplorer.Items(indx).ImageIndex -= 1
                     Next
                     ' The image and the item are removed at the same index, both after the shift
                     ' above, so every remaining item keeps showing its own preview.
-                    ListViewHyDwExplorer.LargeImageList.Images.RemoveAt(oItem.Index)
-                    ListViewHyDwExplorer.Items.RemoveAt(oItem.Index)
+                    ListViewHyDwExplorer.LargeImageList.Images.RemoveAt(iIndex)
+                    ListViewHyDwExplorer.Items.RemoveAt(iIndex)
 
                 Next
                 ListViewHyDwExplorer.EndUpdate()
@@ -715,8 +718,9 @@ Partial Public Class SymbolLibraryUI
         dgvLinkedModels_SelectionChanged(dgvLinkedModels, EventArgs.Empty)
     End Sub
 
-    ''' <summary>Shows the models linked to the first selected symbol.</summary>
+    ''' <summary>Shows the models linked to the first selected symbol; the list takes the keys (Mono gives it no focus on a click).</summary>
     Private Sub ListViewHyDwExplorer_Click(sender As Object, e As EventArgs) Handles ListViewHyDwExplorer.Click
+        ListViewHyDwExplorer.Focus()
         If ListViewHyDwExplorer.SelectedItems.Count > 0 Then PopulateLinkedModelsData(CStr(ListViewHyDwExplorer.SelectedItems(0).Tag))
     End Sub
 

@@ -86,10 +86,12 @@ Public Class SymbolLibraryUITest
         Assert.Empty(Unanswered)
     End Sub
 
-    ''' <summary>Drops a folder or symbol on a folder of the tree (Nothing: below the folders).</summary>
+    ''' <summary>Drags a folder or symbol over a folder of the tree and drops it there (Nothing: below the folders).</summary>
     Private Sub DropOn(ByVal Dragged As Object, ByVal Target As TreeNode)
         Dim oPoint As Drawing.Point = Tree.PointToScreen(If(Target Is Nothing, New Drawing.Point(5, Tree.Height - 5), New Drawing.Point(Target.Bounds.X + 5, Target.Bounds.Y + 5)))
-        Raise(Tree, "DragDrop", New DragEventArgs(New DataObject(Dragged), 0, oPoint.X, oPoint.Y, DragDropEffects.Move, DragDropEffects.Move))
+        Dim oDrag As New DragEventArgs(New DataObject(Dragged), 0, oPoint.X, oPoint.Y, DragDropEffects.Move, DragDropEffects.Move)
+        Raise(Tree, "DragOver", oDrag)
+        Raise(Tree, "DragDrop", oDrag)
     End Sub
 
     <Fact>
@@ -132,20 +134,35 @@ Public Class SymbolLibraryUITest
     Public Sub SelectedSymbolsAreDeletedByButtonMenuAndDeleteKey()
         Open(False, "", False)
         ClickFolder("Valves")
-        SelectSymbols("V1")
+        SelectSymbols("V1", "V2")
         Answer(DialogResult.Yes)
         CType(Item(UI, "tsbDeleteSymbol"), ToolStripButton).PerformClick()
-        SelectSymbols("V2")
+        Assert.Equal("V3", Symbols())
+        Assert.Equal(0, List.Items(0).ImageIndex)
+        SelectSymbols("V3")
         Raise(List, "MouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0))
         Answer(DialogResult.Yes)
         CType(Item(UI, "tsmDeleteSymbol"), ToolStripMenuItem).PerformClick()
         CType(Item(UI, "ContextMenuSymbols"), ContextMenuStrip).Close()
-        SelectSymbols("V3")
+        ClickFolder("Pumps")
+        SelectSymbols("P1")
         Answer(DialogResult.Yes)
         Raise(List, "KeyDown", New KeyEventArgs(Keys.Delete))
         Assert.Equal("", Symbols())
-        Assert.Equal("", SymbolsInFile("Standard", 1))
-        Assert.Empty(Directory.GetFiles(DataPath & "/Standard/Symbols/gif", "V*"))
+        Assert.Equal("", SymbolsInFile("Standard", 1) & SymbolsInFile("Standard", 2))
+        Assert.Equal({"C1.gif"}, Directory.GetFiles(DataPath & "/Standard/Symbols/gif").Select(AddressOf Path.GetFileName))
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnASymbolAfterAMessageGivesTheListTheKeys()
+        Open(False, "", False)
+        ClickFolder("Valves")
+        SelectSymbols("V1")
+        Answer(DialogResult.Yes)
+        CType(Item(UI, "tsbDeleteSymbol"), ToolStripButton).PerformClick()
+        SelectSymbols("V2")
+        Raise(List, "Click", EventArgs.Empty)
+        Assert.True(List.Focused)
     End Sub
 
     <Fact>
@@ -228,6 +245,7 @@ Public Class SymbolLibraryUITest
         DropOn(List.Items(1), Folder("Pumps"))
         Assert.Equal("V3 V2", SymbolsInFile("Standard", 1))
         Assert.Equal({"P1", "V1"}, SymbolsInFile("Standard", 2).Split(" "c).OrderBy(Function(s) s))
+        Assert.Equal(SymbolsInFile("Standard", 2), Symbols())
         Assert.Empty(Unanswered)
     End Sub
 
