@@ -742,6 +742,8 @@ Partial Public Class SymbolLibraryUI
     Private Sub btnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClear.Click
         ' Clearing these fields fires their change handlers, which disable Search and Clear again.
         txtDate.Text = String.Empty
+        ' Set twice: on the data-bound combo the first -1 selects the first entry again (Mono).
+        cmbComponentType.SelectedIndex = -1
         cmbComponentType.SelectedIndex = -1
         TxtModelCode.Text = String.Empty
         txtModelDescription.Text = String.Empty
