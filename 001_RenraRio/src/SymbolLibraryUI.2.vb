@@ -509,12 +509,12 @@ Partial Public Class SymbolLibraryUI
     End Sub
 
     Private Sub tsmCopyAllLink_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmCopyAllLink.Click
-        ' Links are read by file name without extension, under the current library ID. Paste
-        ' writes them under the parent library ID when one is set.
+        ' Links are read by file name without extension, under the parent library ID when one is
+        ' set, as they are shown and pasted.
         Dim sDrawingName As String = oUtility.GetFileName(dgvLinkedModels.Tag)
         sDrawingName = oUtility.GetFileNameWithOutExt(sDrawingName)
         Dim oComponent As New HyDrawDataManger.ComponentData("", Nothing, 0)
-        Dim dt As DataTable = oComponent.GetModelDataLinkedToSymbol(sDrawingName, mvarCurrentLibraryID)
+        Dim dt As DataTable = oComponent.GetModelDataLinkedToSymbol(sDrawingName, If(mvarParentLibraryID > 0, mvarParentLibraryID, mvarCurrentLibraryID))
         If dt.Rows.Count > 0 Then
             ' The format name "CopieData" must match the name read in tsmPastAllLink_Click. An
             ' empty result leaves the clipboard as it was.

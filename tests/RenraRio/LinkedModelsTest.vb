@@ -123,8 +123,15 @@ Public Class LinkedModelsTest
         Assert.Contains("DV-1B|Valve 4/3|Acme", Models)
     End Sub
 
-    <Fact>
-    Public Sub AllLinksOfASymbolAreCopiedAndPastedOntoAnother()
+    <Theory>
+    <InlineData("Standard")>
+    <InlineData("Mine")>
+    Public Sub AllLinksOfASymbolAreCopiedAndPastedOntoAnother(ByVal Library As String)
+        If Library = "Mine" Then
+            RunSql(AddLibrary(Library, False, 1, {"Valves"}), "Insert Into Symbols (DrawingName,MenuID,DisplayOrder) Values ('V1',1,1),('V3',1,2)")
+            Open(False, Library, False)
+            ClickFolder("Valves")
+        End If
         Dim oMenu As ContextMenuStrip = Item(UI, "ContextMenuLinkedModels")
         For Each sSymbol As String In {"V1", "V3"}
             SelectSymbols(sSymbol)
