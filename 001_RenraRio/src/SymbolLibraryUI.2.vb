@@ -505,6 +505,8 @@ Partial Public Class SymbolLibraryUI
         fManageSymbolLibrary.SetResourceManager(oResManager)
         Dim frmManageSymbolLibrary As New fManageSymbolLibrary
         frmManageSymbolLibrary.ShowDialog(Me)
+        ' The open library is found again by its ID, which a rename keeps.
+        mvarCurrentLibraryName = myLibrary.GetNameByLibraryID(mvarCurrentLibraryID)
         PopulateLibraryDropDown()
     End Sub
 

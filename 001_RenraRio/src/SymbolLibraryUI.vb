@@ -15,6 +15,7 @@ Partial Public Class SymbolLibraryUI
     Private mvarParentLibraryID As Integer
     Private mvarParentLibraryName As String
     Private mvarUpdatingLinkedModelList As Boolean
+    Private mvarListingLibraries As Boolean
     Private DIALOUGEMESSAGE As String
     Private SearchedSymbolsViews As Boolean
     Private ParentLibraryDrawingNames As Collection
@@ -343,10 +344,11 @@ Partial Public Class SymbolLibraryUI
 
     Private Sub cmboLibrary_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmboLibrary.SelectedIndexChanged
         Try
-            ' The choice is saved as default before component types and the database are reloaded.
-            ' Any failure is shown in a message box, and the remaining steps do not run.
+            ' The user's choice is saved as default before component types and the database are
+            ' reloaded; the program's own selection (PopulateLibraryDropDown) is not. Any failure
+            ' is shown in a message box, and the remaining steps do not run.
             SelectedLibrary = cmboLibrary.Text
-            SaveselectedLibrary(SelectedLibrary)
+            If Not mvarListingLibraries Then SaveselectedLibrary(SelectedLibrary)
             populateComponentType()
             SelectDatabase()
             ' Paste is enabled only when the library the symbols came from, kept in the paste
@@ -642,7 +644,9 @@ Partial Public Class SymbolLibraryUI
             If myLibrary.IsSubSystem(i) = mvarIsSubSystem Then cmboLibrary.Items.Add(myLibrary.GetLibraryName(i))
         Next
         AddHandler cmboLibrary.SelectedIndexChanged, AddressOf cmboLibrary_SelectedIndexChanged
+        mvarListingLibraries = True
         cmboLibrary.SelectedIndex = Math.Max(cmboLibrary.Items.IndexOf(mvarCurrentLibraryName), Math.Min(0, cmboLibrary.Items.Count - 1))
+        mvarListingLibraries = False
     End Sub
 
     ''' <summary>Opens the current library: its ID, its parent and the parent's drawing names, its data layer and its folder tree.</summary>

@@ -30,6 +30,7 @@ Public Class SymbolLibraryUITest
         CType(Item(UI, "cmboLibrary"), ComboBox).SelectedItem = "Other"
         Assert.Equal("Other folder", Tree.Nodes(0).Text)
         Assert.Equal("", Symbols())
+        Open(False, "", True)
         Open(False, "", False)
         Assert.Equal("Other", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
         Assert.Equal("Other folder", Tree.Nodes(0).Text)

@@ -68,8 +68,9 @@ Public Class fManageSymbolLibraryTest
     <Fact>
     Public Sub AUserLibraryIsRenamedAndDeletedWithItsFiles()
         Open(False, "", False)
+        ManageLibraries(Sub() Add("Mine", "None"))
+        CType(Item(UI, "cmboLibrary"), ComboBox).SelectedItem = "Mine"
         ManageLibraries(Sub()
-                            Add("Mine", "None")
                             CType(Item(oDialog, "ListLibraries"), ListBox).SelectedItem = "Mine"
                             CType(Item(oDialog, "TextBoxLibraryName"), TextBox).Text = "Yours"
                             Answer(DialogResult.Yes)
@@ -77,6 +78,9 @@ Public Class fManageSymbolLibraryTest
                         End Sub)
         Assert.Equal("Standard< SubSys< Yours<", Catalogue())
         Assert.True(File.Exists(DataPath & "/Yours/MenuData/Yours.mdb"))
+        Assert.Equal("Yours", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
+        Open(False, "", False)
+        Assert.Equal("Yours", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
         ManageLibraries(Sub()
                             CType(Item(oDialog, "ListLibraries"), ListBox).SelectedItem = "Yours"
                             Answer(DialogResult.Yes)
