@@ -78,7 +78,9 @@ Partial Public Class SymbolLibraryUI
                                 oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
                             Else
                                 ' Refuses the move when the target lies inside the dragged folder.
-                                If Not selNode.FullPath.StartsWith(ChildNode.FullPath & TreeViewHyDwExplorer.PathSeparator) Then
+                                Dim oAncestor As TreeNode = selNode.Parent
+                                Do Until oAncestor Is Nothing OrElse oAncestor Is ChildNode : oAncestor = oAncestor.Parent : Loop
+                                If oAncestor Is Nothing Then
                                     ChildNode.Remove()
                                     selNode.Nodes.Add(ChildNode)
                                     oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)

@@ -99,6 +99,7 @@ Public Class SymbolLibraryUITest
     Public Sub FoldersAreDraggedButNotIntoTheirOwnSubfolders()
         Using oLib As New LibrariesData(DataPath & "/Standard/MenuData/Standard.mdb")
             oLib.AddMenuItem("Inline", 3)
+            oLib.AddMenuItem("Valves", 0)
         End Using
         Open(False, "", False)
         For Each sTarget As String In {"Valves\Check valves", "Valves\Check valves\Inline"}
@@ -108,12 +109,15 @@ Public Class SymbolLibraryUITest
             Assert.NotNull(Folder("Valves\Check valves\Inline"))
         Next
         Answer(DialogResult.OK)
+        DropOn(Tree.Nodes(2), Folder("Valves\Check valves"))
+        Answer(DialogResult.OK)
         DropOn(Folder("Valves\Check valves"), Folder("Pumps"))
         Answer(DialogResult.OK)
         DropOn(Folder("Valves"), Folder("Pumps"))
         Open(False, "", False)
         Assert.NotNull(Folder("Pumps\Valves"))
         Assert.NotNull(Folder("Pumps\Check valves\Inline"))
+        Assert.NotNull(Folder("Pumps\Check valves\Valves"))
     End Sub
 
     <Fact>
