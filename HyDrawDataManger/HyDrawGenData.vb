@@ -102,17 +102,13 @@ Public Class HyDrawGenData
         Return oConn.ConnectionString.Replace("Initial Catalog=" & DataBaseName & ";", "Initial Catalog=" & Catalog & ";")
     End Function
 
-    ''' <summary>Runs a statement on a database of the server; False when the server refuses it.</summary>
+    ''' <summary>Runs a statement on a database of the server; when the server refuses it, its error is raised for the caller to show.</summary>
     Private Function ExecuteOnServer(ByVal Catalog As String, ByVal sqlText As String) As Boolean
-        Try
-            Using oServer As New OleDbConnection(ServerConnectionString(Catalog))
-                oServer.Open()
-                Call New OleDbCommand(sqlText, oServer).ExecuteNonQuery()
-            End Using
-            Return True
-        Catch ex As OleDbException
-            Return False
-        End Try
+        Using oServer As New OleDbConnection(ServerConnectionString(Catalog))
+            oServer.Open()
+            Call New OleDbCommand(sqlText, oServer).ExecuteNonQuery()
+        End Using
+        Return True
     End Function
 #End Region
 

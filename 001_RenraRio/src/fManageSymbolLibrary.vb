@@ -163,6 +163,9 @@ Public Class fManageSymbolLibrary
                     End If
                     If oUtil.UseSQLLibrary Then
                         oHyDrawGenData.RenameDatabase(oldLibName, newLibName)
+                        ' The folder that Add makes in both modes, where the pictures are read
+                        ' from, follows the database.
+                        System.IO.Directory.Move(oUtil.SymbolLibraryPath & "\" & oldLibName, oUtil.SymbolLibraryPath & "\" & newLibName)
                     Else
                         ' The folder is moved first because the file rename uses paths under the
                         ' new folder. Example: "A" to "B" moves ...\A to ...\B, then

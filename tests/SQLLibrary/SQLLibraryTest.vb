@@ -133,10 +133,17 @@ Public Class SQLLibraryManagerTest
     Public Sub ALibraryIsAddedRenamedAndDeletedOnTheServer()
         Open(False, "", False)
         Assert.Equal("Valves Pumps", String.Join(" ", Tree().Nodes.Cast(Of TreeNode).Select(Function(n) n.Text)))
-        Dim sAdded As String = Nothing, sRenamed As String = Nothing
+        Dim sAdded As String = Nothing, sRenamed As String = Nothing, sRefused As String = Nothing
         OnDialog(Sub(oDialog)
                      Dim oName As TextBox = Item(oDialog, "TextBoxLibraryName")
                      Dim oList As ListBox = Item(oDialog, "ListLibraries")
+                     oName.Text = "ComponentData"
+                     CType(Item(oDialog, "comboParentLibrary"), ComboBox).Text = "None"
+                     OnDialog(Sub(oBox)
+                                  sRefused = Tables("ComponentData")
+                                  oBox.DialogResult = DialogResult.OK
+                              End Sub)
+                     CType(Item(oDialog, "ButtonAddNew"), Button).PerformClick()
                      oName.Text = "Mine"
                      CType(Item(oDialog, "comboParentLibrary"), ComboBox).Text = "None"
                      CType(Item(oDialog, "ButtonAddNew"), Button).PerformClick()
@@ -145,15 +152,16 @@ Public Class SQLLibraryManagerTest
                      oName.Text = "Yours"
                      Answer(DialogResult.Yes)
                      CType(Item(oDialog, "ButtonRename"), Button).PerformClick()
-                     sRenamed = String.Join(" ", Directory.GetFiles(Server).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f))
+                     sRenamed = String.Join(" ", Directory.GetFiles(Server).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f)) & " " & Directory.Exists(DataPath & "/Yours")
                      oList.SelectedItem = "Yours"
                      Answer(DialogResult.Yes)
                      CType(Item(oDialog, "ButtonDelete"), Button).PerformClick()
                      oDialog.Close()
                  End Sub)
         CType(Item(UI, "butManageLibrary"), Button).PerformClick()
+        Assert.Equal("ComponentTypes Manufacturers ModelSymbolLinks Models Properties PropertyValues", sRefused)
         Assert.Equal("Applications Libraries MenuItems Symbols", sAdded)
-        Assert.Equal("ComponentData HyDrawGenData Standard Yours", sRenamed)
+        Assert.Equal("ComponentData HyDrawGenData Standard Yours True", sRenamed)
         Assert.False(File.Exists(Server & "Yours"))
         Dim oCatalogue As New CLibraryList
         Assert.Equal({"Standard", "SubSys"}, Enumerable.Range(0, oCatalogue.GetCount).Select(Function(i) oCatalogue.GetLibraryName(i)))
