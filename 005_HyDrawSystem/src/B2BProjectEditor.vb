@@ -16,11 +16,11 @@ Friend Class ConnectionDescriptor
     Private oResManager As VestLocalization.ResManager
 
     ''' <summary>
-    ''' The argument must not be Nothing, because ToString is called on it first. GetValue ignores
-    ''' the component and returns this connection, so each descriptor serves exactly one connection.
+    ''' The row is named by its place, unique among its siblings. GetValue ignores the component
+    ''' and returns this connection, so each descriptor serves exactly one connection.
     ''' </summary>
     Public Sub New(ByRef PropCont As Connection, ByVal Index As Integer, ByVal attrs() As System.Attribute)
-        MyBase.New(PropCont.ToString, attrs)
+        MyBase.New("#" & Index, attrs)
         varCont = PropCont
         Me.index = Index
         oResManager = New VestLocalization.ResManager
@@ -28,7 +28,7 @@ Friend Class ConnectionDescriptor
 
     Public Sub New(ByRef PropCont As Connection, ByVal Index As Integer)
 
-        MyBase.New(PropCont.ToString, Nothing)
+        MyBase.New("#" & Index, Nothing)
         varCont = PropCont
         Me.index = Index
         oResManager = New VestLocalization.ResManager
@@ -88,7 +88,7 @@ Friend Class ConnectionDescriptor
 
     Public Overrides ReadOnly Property Name() As String
         Get
-            Return varCont.ToString
+            Return "#" & index
         End Get
     End Property
 
@@ -129,11 +129,11 @@ Friend Class EnvelopeDescriptor
     Private oResManager As VestLocalization.ResManager
 
     ''' <summary>
-    ''' The argument must not be Nothing, because ToString is called on it first. GetValue returns
-    ''' this envelope whatever component is passed.
+    ''' The row is named by its place, unique among its siblings. GetValue returns this envelope
+    ''' whatever component is passed.
     ''' </summary>
     Public Sub New(ByRef PropEnv As Envelope, ByVal Index As Integer, ByVal attrs() As System.Attribute)
-        MyBase.New(PropEnv.ToString, attrs)
+        MyBase.New("#" & Index, attrs)
         varEnvelp = PropEnv
         Me.index = Index
         oResManager = New VestLocalization.ResManager
@@ -141,7 +141,7 @@ Friend Class EnvelopeDescriptor
 
     Public Sub New(ByRef PropEnv As Envelope, ByVal Index As Integer)
 
-        MyBase.New(PropEnv.ToString, Nothing)
+        MyBase.New("#" & Index, Nothing)
         varEnvelp = PropEnv
         Me.index = Index
         oResManager = New VestLocalization.ResManager
@@ -195,7 +195,7 @@ Friend Class EnvelopeDescriptor
 
     Public Overrides ReadOnly Property Name() As String
         Get
-            Return varEnvelp.ToString
+            Return "#" & index
         End Get
     End Property
 
@@ -532,14 +532,14 @@ Friend Class LinkedDocsColDescriptor
     Private strDocsType As String
     Private oresManager As VestLocalization.ResManager
     Public Sub New(ByRef LinkedDocs As LinkedDocuments, ByVal DocsType As String, ByVal attrs() As System.Attribute)
-        MyBase.New(LinkedDocs.ToString, attrs)
+        MyBase.New(DocsType, attrs)
         LinkedDocsCol = LinkedDocs
         strDocsType = DocsType
         oresManager = New VestLocalization.ResManager
     End Sub
 
     Public Sub New(ByRef LinkedDocs As LinkedDocuments, ByVal DocsType As String)
-        MyBase.New(LinkedDocs.ToString, Nothing)
+        MyBase.New(DocsType, Nothing)
         LinkedDocsCol = LinkedDocs
         strDocsType = DocsType
         oresManager = New VestLocalization.ResManager
@@ -593,7 +593,7 @@ Friend Class LinkedDocsColDescriptor
 
     Public Overrides ReadOnly Property Name() As String
         Get
-            Return LinkedDocsCol.ToString()
+            Return strDocsType
         End Get
     End Property
 
@@ -621,20 +621,21 @@ Friend Class LinkedDocsColDescriptor
     End Sub
 End Class
 ''' <summary>
-''' Exposes one LinkedDocument as a read-only row labelled with its own Description.
+''' Exposes one LinkedDocument as a read-only row labelled with its own Description, and named by
+''' its place in the list, unique among its siblings.
 ''' </summary>
 Friend Class LinkedDocumentDescriptor
     Inherits PropertyDescriptor
     Private LinkedDoc As LinkedDocument = Nothing
     Private oResManager As VestLocalization.ResManager
-    Public Sub New(ByRef LinkedDoc As LinkedDocument, ByVal attrs() As System.Attribute)
-        MyBase.New(LinkedDoc.ToString, attrs)
+    Public Sub New(ByRef LinkedDoc As LinkedDocument, ByVal Index As Integer, ByVal attrs() As System.Attribute)
+        MyBase.New("#" & Index, attrs)
         Me.LinkedDoc = LinkedDoc
         oResManager = New VestLocalization.ResManager
     End Sub
 
-    Public Sub New(ByRef LinkedDoc As LinkedDocument)
-        MyBase.New(LinkedDoc.ToString, Nothing)
+    Public Sub New(ByRef LinkedDoc As LinkedDocument, ByVal Index As Integer)
+        MyBase.New("#" & Index, Nothing)
         Me.LinkedDoc = LinkedDoc
         oResManager = New VestLocalization.ResManager
     End Sub
@@ -684,7 +685,7 @@ Friend Class LinkedDocumentDescriptor
 
     Public Overrides ReadOnly Property Name() As String
         Get
-            Return LinkedDoc.ToString
+            Return MyBase.Name
         End Get
     End Property
 

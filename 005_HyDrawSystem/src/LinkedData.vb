@@ -307,7 +307,7 @@ Public Class LinkedDocuments : Inherits System.Collections.CollectionBase : Impl
             attrs(1) = New TypeConverterAttribute(GetType(LinkedDocumentConverter))
 
             Dim ppDescriptor As LinkedDocumentDescriptor = _
-                New LinkedDocumentDescriptor(List.Item(collIndex), attrs)
+                New LinkedDocumentDescriptor(List.Item(collIndex), collIndex, attrs)
 
             ppCollection.Add(ppDescriptor)
         Next

@@ -532,14 +532,14 @@ Friend Class ComponentDescriptor
     Private oResManager As ResManager
 
     Sub New(ByRef PropComp As Component, ByVal Index As Integer, ByVal attrs() As Attribute)
-        MyBase.New(PropComp.ToString, attrs)
+        MyBase.New("#" & Index, attrs)
         varComponent = PropComp
         compIndex = Index
         oResManager = New ResManager
     End Sub
 
     Sub New(ByRef PropComp As Component, ByVal Index As Integer)
-        MyBase.New(PropComp.ToString, Nothing)
+        MyBase.New("#" & Index, Nothing)
         varComponent = PropComp
         compIndex = Index
         oResManager = New ResManager
@@ -587,7 +587,7 @@ Friend Class ComponentDescriptor
     End Property
     Public Overrides ReadOnly Property Name() As String
         Get
-            Return varComponent.ToString
+            Return "#" & compIndex
         End Get
     End Property
     Public Overrides ReadOnly Property PropertyType() As System.Type

@@ -63,4 +63,35 @@ Public Class EditpropertiesTest
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShowsEachItemOfAListAndEachLinkedDocumentInItsOwnRow()
+        Dim oSystem As New HyDrawSystem.HyDSystem()
+        For i As Integer = 1 To 2
+            oSystem.Components.Add(New HyDrawSystem.Component)
+            oSystem.Connections.Add(New HyDrawSystem.Connection)
+            oSystem.Envelopes.Add(New HyDrawSystem.Envelope)
+            oSystem.MiscComponents.Add(New HyDrawSystem.MiscComponent)
+        Next
+        Dim oData = oSystem.Components(0).LinkedData
+        oData.LinkedDocuments = New HyDrawSystem.LinkedDocuments
+        oData.LinkedGeometries = New HyDrawSystem.LinkedDocuments
+        oData.LinkedDocuments.Add(New HyDrawSystem.LinkedDocument("a.pdf", "Datasheet", "C:\Docs"))
+        oData.LinkedDocuments.Add(New HyDrawSystem.LinkedDocument("b.pdf", "Datasheet", "C:\Docs"))
+        oData.LinkedGeometries.Add(New HyDrawSystem.LinkedDocument("v.ipt", "Model", "C:\Docs"))
+        Using oForm As New Form
+            Dim oPanel As New HyDrawSystem.Editproperties
+            oForm.Controls.Add(oPanel)
+            oForm.Show()
+            ' The values of the grid's rows, in the grid's order (by label).
+            Dim Shown = Function(oObject As Object) As Object()
+                            oPanel.SelectedObject = oObject
+                            Return oPanel.propgrid.SelectedGridItem.Parent.GridItems.Cast(Of GridItem).Select(Function(o) o.Value).ToArray()
+                        End Function
+            For Each oList As IEnumerable In {oSystem.Components, oSystem.Connections, oSystem.Envelopes, oSystem.MiscComponents, oData.LinkedDocuments}
+                Assert.Equal(oList.Cast(Of Object).ToArray(), Shown(oList))
+            Next
+            Assert.Equal({oData.LinkedGeometries, oData.LinkedDocuments}, Shown(oData))
+        End Using
+    End Sub
+
 End Class
