@@ -410,7 +410,7 @@ End Class
 ''' selected from drop down list.
 ''' </summary>
 Class BalloonTypeConverter
-    Inherits System.ComponentModel.TypeConverter
+    Inherits System.ComponentModel.StringConverter
 
 
     ''' <summary>
@@ -452,7 +452,7 @@ End Class
 ''' selected from drop down list.
 ''' </summary>
 Class SymbolTypeConverter
-    Inherits System.ComponentModel.TypeConverter
+    Inherits System.ComponentModel.StringConverter
 
     ''' <summary>
     ''' Same pattern as BalloonTypeConverter, reading the list from the Symbol's SymbolType spec; a
@@ -486,7 +486,7 @@ End Class
 ''' selected from drop down list.
 ''' </summary>
 Class PhysicalConnectionConverter
-    Inherits System.ComponentModel.TypeConverter
+    Inherits System.ComponentModel.StringConverter
 
     ''' <summary>
     ''' Same pattern, reading the list from the Symbol's PhysicalConnection spec; a non-Symbol owner

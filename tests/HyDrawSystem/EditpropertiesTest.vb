@@ -94,4 +94,24 @@ Public Class EditpropertiesTest
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TakesATypedSymbolTypeBalloonTypeAndConnection()
+        Dim oSymbol As New HyDrawSystem.Symbol("Item ID")
+        oSymbol.SymbolType = New HyDrawSystem.PropertySpec("SymbolType", "Symbol type", "Valve", True, {"Valve", "Pump"})
+        oSymbol.BalloonType = New HyDrawSystem.PropertySpec("BalloonType", "Balloon", "Circle", True, {"Circle", "None"})
+        Using oForm As New Form
+            Dim oPanel As New HyDrawSystem.Editproperties
+            oForm.Controls.Add(oPanel)
+            oForm.Show()
+            oPanel.SelectedObject = oSymbol
+            ' The grid takes typed text only through the row's converter, with the row as its context.
+            For Each oRow In oPanel.propgrid.SelectedGridItem.Parent.GridItems.Cast(Of GridItem).Where(Function(o) {"Symbol type", "Balloon", "Connection"}.Contains(o.Label))
+                Dim oContext = CType(oRow, System.ComponentModel.ITypeDescriptorContext)
+                Assert.True(oRow.PropertyDescriptor.Converter.CanConvertFrom(oContext, GetType(String)), oRow.Label)
+                oRow.PropertyDescriptor.SetValue(oSymbol, oRow.PropertyDescriptor.Converter.ConvertFrom(oContext, Nothing, "Typed"))
+            Next
+            Assert.Equal({"Typed", "Typed", "Typed"}, {oSymbol.SymbolType.Value, oSymbol.BalloonType.Value, oSymbol.PhysicalConnection.Value})
+        End Using
+    End Sub
+
 End Class
