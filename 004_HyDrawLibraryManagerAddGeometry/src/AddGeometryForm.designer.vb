@@ -143,7 +143,6 @@ Partial Class AddGeometryForm
         Me.butOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.butOK.BackColor = System.Drawing.SystemColors.Control
         Me.butOK.Cursor = System.Windows.Forms.Cursors.Default
-        Me.butOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.butOK.Enabled = False
         Me.butOK.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.butOK.ForeColor = System.Drawing.SystemColors.ControlText
@@ -343,7 +342,6 @@ Partial Class AddGeometryForm
         '
         'AddWebDoc
         '
-        Me.AddWebDoc.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.AddWebDoc.Enabled = False
         Me.AddWebDoc.Location = New System.Drawing.Point(420, 71)
         Me.AddWebDoc.Name = "AddWebDoc"

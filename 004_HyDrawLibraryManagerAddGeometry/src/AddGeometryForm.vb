@@ -83,9 +83,8 @@ Public Class AddGeometryForm
                 Dim CadFileFullName As String
                 If cmbCategory.Text.Trim = String.Empty Then
                     MsgBox(resManager.GetString("SelectCadFileCategory"), MsgBoxStyle.OkOnly, Text)
-                    ' OK carries DialogResult.OK, so this keeps the dialog open for the user to
+                    ' Leaving before DialogResult is set keeps the dialog open for the user to
                     ' pick a category.
-                    Me.DialogResult = Windows.Forms.DialogResult.None
                     Exit Sub
                 End If
 
@@ -140,14 +139,16 @@ Public Class AddGeometryForm
                         MsgBox(resManager.GetString("File") & " " & CadFileFullName & " " & resManager.GetString("DoesNotExistInTheSelectedFolder"), MsgBoxStyle.OkOnly, Text)
                     End If
                 Next
-            Else
-                AddNewCADWebFile()
+            ElseIf Not AddNewCADWebFile() Then
+                Exit Sub
             End If
 
         Catch ex As Exception
             ' Stops at the failing file; entries written for earlier files stay written.
             MsgBox(ex.Message)
         End Try
+        ' Set here, not on the button: under Mono setting it closes a modal dialog at once.
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
 
@@ -363,21 +364,16 @@ Public Class AddGeometryForm
         AddNewCADWebFile()
         butOK.Enabled = False
         butCancel.Text = resManager.GetString("Close")
-
-        ' AddWebDoc carries DialogResult.OK; resetting it keeps the dialog open so more addresses
-        ' can be added.
-        Me.DialogResult = Windows.Forms.DialogResult.None
     End Sub
 
     ''' <summary>
-    ''' Also reached from OK. Each failed check clears DialogResult so the dialog stays open.
+    ''' Also reached from OK, which closes the dialog only when this returns True.
     ''' </summary>
-    Private Sub AddNewCADWebFile()
+    Private Function AddNewCADWebFile() As Boolean
         ' Add WEB CadFile
         If cmbWebCategory.Text.Trim = String.Empty Then
             MsgBox(resManager.GetString("SelectCADCategory"), MsgBoxStyle.OkOnly, Text)
-            Me.DialogResult = Windows.Forms.DialogResult.None
-            Exit Sub
+            Return False
         End If
 
         Dim url As String = Me.url.Text
@@ -386,8 +382,7 @@ Public Class AddGeometryForm
         Dim uri As Uri = Nothing
         If dataGeometry.isValidWebpath(url, uri) = False Then
             MsgBox(resManager.GetString("InvalidCadFilePath"), MsgBoxStyle.OkOnly, Text)
-            Me.DialogResult = Windows.Forms.DialogResult.None
-            Exit Sub
+            Return False
         End If
 
         Dim fld As String = String.Empty
@@ -400,8 +395,7 @@ Public Class AddGeometryForm
 
         If filename.ToString Is String.Empty Then
             MsgBox(resManager.GetString("InvalidCadFilePath"), MsgBoxStyle.OkOnly, Text)
-            Me.DialogResult = Windows.Forms.DialogResult.None
-            Exit Sub
+            Return False
         End If
 
         If dataGeometry.isGeometryExists(filename) = False Then
@@ -411,7 +405,8 @@ Public Class AddGeometryForm
                 dataGeometry.UpdateGeometry(filename, filename, cmbWebCategory.Text, subfld, fld, True)
             End If
         End If
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Runs on both checking and unchecking without testing Checked. The OK state is recomputed

@@ -44,16 +44,32 @@ Public Class AddGeometryTest
     End Sub
 
     <Fact>
-    Public Sub AddsWebDocumentByUrl()
-        NewCatalogue("Manuals")
-        Using oForm = Shown(New AG.AddGeometryForm)
-            F(oForm, "WebDocument").Checked = True
-            F(oForm, "url").Text = "www.example.com/docs/pumps/pump.pdf"
-            F(oForm, "cmbWebCategory").Text = "Manuals"
-            F(oForm, "AddWebDoc").PerformClick()
+    Public Sub AddsWebDocumentsAndFilesStayingOpenUntilDone()
+        Dim sDir As String = NewCatalogue("Manuals")
+        Dim bClosed As Boolean
+        WhenShown("AddGeometryForm", Sub(oForm)
+                                         AddHandler oForm.FormClosed, Sub() bClosed = True
+                                         F(oForm, "WebDocument").Checked = True
+                                         F(oForm, "url").Text = "www.example.com/docs/pumps/pump.pdf"
+                                         F(oForm, "cmbWebCategory").Text = "Manuals"
+                                         F(oForm, "AddWebDoc").PerformClick()
+                                         Assert.False(bClosed)
+                                         ' files ticked without a category: asked for one, the dialog stays open
+                                         F(oForm, "DocumentOnLAN").Checked = True
+                                         Answer("OK")
+                                         AddFiles(oForm, Path.Combine(sDir, "Lib"), False, "")
+                                         Assert.False(bClosed)
+                                         F(oForm, "cmbCategory").Text = "Manuals"
+                                         F(oForm, "butOK").PerformClick()
+                                     End Sub)
+        Using oForm As New AG.AddGeometryForm
+            oForm.ShowDialog()
+            CheckDialogs()
+            Assert.Equal(DialogResult.OK, oForm.DialogResult)
         End Using
         Assert.Equal("http://www.example.com|/docs/pumps/", FolderOf("pump.pdf"))
         Assert.Equal(1L, Convert.ToInt64(Scalar("Select Count(*) From FolderPath Where isWebFolder <> 0")))
+        Assert.Equal(Path.Combine(sDir, "Lib") & "|Pumps", FolderOf("Pump1.ipt"))
     End Sub
 
     <Fact>
