@@ -96,17 +96,17 @@ Public Partial Class fManageCADFiles
             Dim fileName As String = Me.DGVSearchResults.Rows(rowIndex).Cells("FileName").Value
 
             ' For a file linked to a component, the link is deleted before the geometry; answering
-            ' No leaves both. The grid row is removed directly, without a refill.
+            ' No leaves both. The file's row is removed from the grid's data, without a refill.
             If dataGeometry.isGeometryAttached(fileName) Then
                 If MsgBox(resManager.GetString("TheFileIsLinkedToComponentDoYouWantDeleteTheFileAndComponentLink"), MsgBoxStyle.YesNo, Text) = MsgBoxResult.Yes Then
                     dataGeometry.DeleteLinkData(fileName)
                     dataGeometry.DeleteGeometry(fileName)
-                    Me.DGVSearchResults.Rows.Remove(Me.DGVSearchResults.SelectedRows(0))
+                    CType(Me.DGVSearchResults.DataSource, BindingSource).RemoveAt(rowIndex)
                     Exit Sub
                 End If
             ElseIf MsgBox(resManager.GetString("AreYouSureYouWantToDeleteTheFile"), MsgBoxStyle.YesNo, Text) = MsgBoxResult.Yes Then
                 dataGeometry.DeleteGeometry(fileName)
-                Me.DGVSearchResults.Rows.Remove(Me.DGVSearchResults.SelectedRows(0))
+                CType(Me.DGVSearchResults.DataSource, BindingSource).RemoveAt(rowIndex)
             End If
 
         End If

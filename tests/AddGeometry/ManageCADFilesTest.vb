@@ -44,14 +44,16 @@ Public Class ManageCADFilesTest
             F(oForm, "cmbSelecteditemCategory").SelectedItem = "Pumps"
             F(oForm, "tbsSaveDoc").PerformClick()
             Assert.Equal("Pumps", Scalar("Select CategoryName From CADFiles c, Category k Where c.CategoryID = k.CategoryID And FileName = 'Valve.dwg'"))
-            ' delete, with its component link, after asking
+            ' delete, with its component link, after asking; the list shows the other files
+            F(oForm, "cmbCategory").SelectedIndex = 0
+            F(oForm, "TxtfilterFileName").Text = ""
             SelectFile(oForm, "Valve.dwg")
             Answer("Yes")
             F(oForm, "tbsDeleteDoc").PerformClick()
             CheckDialogs()
             Assert.Equal(0L, Count("Select Count(*) From CADFiles Where FileName = 'Valve.dwg'"))
             Assert.Equal(0L, Count("Select Count(*) From ComponentCADFile"))
-            Assert.Equal(0, Grid(oForm).Rows.Count)
+            Assert.Equal({"Pump1.ipt", "Ball.png", "Other.dwg"}, Grid(oForm).Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("FileName").Value).ToArray())
         End Using
     End Sub
 
