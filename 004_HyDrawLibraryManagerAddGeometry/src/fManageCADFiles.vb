@@ -65,8 +65,8 @@ Public Partial Class fManageCADFiles
         oAddGeometryForm.ShowDialog(Me)
 
         dataGeometry = New GeometryData()
-        PopulateGeometryData()
         PopulateCategories()
+        PopulateGeometryData()
 
         If cmbCategory.Items.Count > 0 Then
             cmbCategory.SelectedIndex = 0

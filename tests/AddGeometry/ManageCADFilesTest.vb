@@ -89,6 +89,9 @@ Public Class ManageCADFilesTest
             F(oForm, "tbsAddDoc").PerformClick()
             CheckDialogs()
             Assert.Equal(5, Grid(oForm).Rows.Count)
+            ' the file selected after the refill is saved with its own category
+            F(oForm, "tbsSaveDoc").PerformClick()
+            Assert.Equal(0L, Count("Select Count(*) From CADFiles Where CategoryID Not In (Select CategoryID From Category)"))
         End Using
     End Sub
 
