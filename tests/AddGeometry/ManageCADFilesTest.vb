@@ -125,6 +125,10 @@ Public Class ManageCADFilesTest
                                            oList.SelectedItem = "Gears"
                                            F(oEdit, "TxtCategoryName").Text = "Gear"
                                            F(oEdit, "ButModifyCategory").PerformClick()
+                                           oList.SelectedItem = "Gear"
+                                           F(oEdit, "TxtCategoryName").Text = "Valves"
+                                           Answer("OK")
+                                           F(oEdit, "ButModifyCategory").PerformClick()
                                            oList.SelectedItem = "Pumps"
                                            Answer("OK")
                                            F(oEdit, "ButDelCategory").PerformClick()
@@ -141,6 +145,7 @@ Public Class ManageCADFilesTest
             CheckDialogs()
             Assert.Equal({"Pumps", "Seals", "Valves"}, CType(F(oForm, "cmbSelecteditemCategory"), ComboBox).Items.Cast(Of Object).ToArray())
         End Using
+        Assert.Equal(3L, Count("Select Count(*) From Category"))
     End Sub
 
     <Fact>
