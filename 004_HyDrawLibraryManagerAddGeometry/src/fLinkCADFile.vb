@@ -161,9 +161,10 @@ Public Class fLinkCADFile
 
         'Deselect first row 
         If DGVSearchResults.RowCount > 0 Then
-            ' Leaves no row selected, so OK reports that a file must be chosen instead of taking
-            ' the first row by default.
+            ' Leaves no row selected or current, so OK reports that a file must be chosen instead
+            ' of taking the first row by default, and a click on the first row shows its preview.
             DGVSearchResults.Rows(0).Selected = False
+            DGVSearchResults.CurrentCell = Nothing
         End If
 
         'Set MinimumWidth to Width

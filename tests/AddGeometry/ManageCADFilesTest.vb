@@ -176,13 +176,15 @@ Public Class ManageCADFilesTest
         ' OK closes the form, which disposes it when not shown as a dialog
         Dim oGrid As DataGridView = Grid(oForm)
         F(oForm, "cmbCategory").SelectedItem = "Valves"
+        Assert.Equal(3, oGrid.Rows.Count)
+        oGrid.CurrentCell = oGrid.Rows(2).Cells("FileName")
+        oGrid.Rows(2).Selected = True
+        ' the one row the filter leaves shows its own preview when clicked
         F(oForm, "TxtfilterFileName").Text = "Ba"
         Assert.Equal(1, oGrid.Rows.Count)
-        F(oForm, "TxtfilterFileName").Text = ""
-        Assert.Equal(3, oGrid.Rows.Count)
-        oGrid.CurrentCell = oGrid.Rows(1).Cells("FileName")
-        oGrid.Rows(1).Selected = True
-        Assert.NotNull(F(oForm, "Image1").BackgroundImage)
+        oGrid.CurrentCell = oGrid.Rows(0).Cells("FileName")
+        oGrid.Rows(0).Selected = True
+        Assert.Equal(New Size(256, 192), F(oForm, "Image1").BackgroundImage.Size)
         F(oForm, "butOK").PerformClick()
         Assert.Equal(DialogResult.OK, oForm.DialogResult)
         Assert.Equal({"Ball.png", "Valves", RootOf() & "\Valves"}, {oForm.SelectedCADFile.FileName, oForm.SelectedCADFile.Description, oForm.SelectedCADFile.FolderPath})
