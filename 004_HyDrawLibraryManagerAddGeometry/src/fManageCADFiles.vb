@@ -96,17 +96,20 @@ Public Partial Class fManageCADFiles
             Dim fileName As String = Me.DGVSearchResults.Rows(rowIndex).Cells("FileName").Value
 
             ' For a file linked to a component, the link is deleted before the geometry; answering
-            ' No leaves both. The file's row is removed from the grid's data, without a refill.
+            ' No leaves both. The file's row is removed from the grid's data, without a refill, and the
+            ' details are shown again for the row then selected (Mono shows them while it removes).
             If dataGeometry.isGeometryAttached(fileName) Then
                 If MsgBox(resManager.GetString("TheFileIsLinkedToComponentDoYouWantDeleteTheFileAndComponentLink"), MsgBoxStyle.YesNo, Text) = MsgBoxResult.Yes Then
                     dataGeometry.DeleteLinkData(fileName)
                     dataGeometry.DeleteGeometry(fileName)
                     CType(Me.DGVSearchResults.DataSource, BindingSource).RemoveAt(rowIndex)
+                    DGVSearchResults_SelectionChanged(Nothing, Nothing)
                     Exit Sub
                 End If
             ElseIf MsgBox(resManager.GetString("AreYouSureYouWantToDeleteTheFile"), MsgBoxStyle.YesNo, Text) = MsgBoxResult.Yes Then
                 dataGeometry.DeleteGeometry(fileName)
                 CType(Me.DGVSearchResults.DataSource, BindingSource).RemoveAt(rowIndex)
+                DGVSearchResults_SelectionChanged(Nothing, Nothing)
             End If
 
         End If

@@ -24,9 +24,11 @@ Public Class ManageCADFilesTest
         Return F(oForm, "DGVSearchResults")
     End Function
 
-    ''' <summary>Selects the grid row of this file, which fills the details panel and the preview.</summary>
+    ''' <summary>Selects the grid row of this file as a click does, which fills the details panel and the preview.</summary>
     Private Sub SelectFile(ByVal oForm As Form, ByVal FileName As String)
-        Grid(oForm).Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("FileName").Value = FileName).Selected = True
+        Dim oRow As DataGridViewRow = Grid(oForm).Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("FileName").Value = FileName)
+        Grid(oForm).CurrentCell = oRow.Cells("FileName")
+        oRow.Selected = True
     End Sub
 
     <Fact>
@@ -54,6 +56,7 @@ Public Class ManageCADFilesTest
             Assert.Equal(0L, Count("Select Count(*) From CADFiles Where FileName = 'Valve.dwg'"))
             Assert.Equal(0L, Count("Select Count(*) From ComponentCADFile"))
             Assert.Equal({"Pump1.ipt", "Ball.png", "Other.dwg"}, Grid(oForm).Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("FileName").Value).ToArray())
+            Assert.Equal("\Valves\" & Grid(oForm).SelectedRows(0).Cells("FileName").Value, F(oForm, "txtRelativeFilepath").Text)
         End Using
     End Sub
 
