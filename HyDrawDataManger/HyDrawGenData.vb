@@ -84,7 +84,7 @@ Public Class HyDrawGenData
             Return False
         End Try
         For Each oRow As DataRow In oTables.Rows
-            If Not ExecuteOnServer(DatabaseName, "SELECT * INTO [" & oRow("name") & "] FROM [" & SourceDatabaseName & "].dbo.[" & oRow("name") & "] WHERE 1=0") Then Return False
+            ExecuteOnServer(DatabaseName, "SELECT * INTO [" & oRow("name") & "] FROM [" & SourceDatabaseName & "].dbo.[" & oRow("name") & "] WHERE 1=0")
         Next
         Return True
     End Function
