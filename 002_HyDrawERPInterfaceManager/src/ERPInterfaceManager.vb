@@ -44,6 +44,7 @@ Public Class ERPInterfaceManager
 
     Private Sub ReadDataFromExcelFile()
         oExcelTable = New DataTable()
+        strArrayColumnHeaders = Nothing
         Dim oSheet As Object = Nothing
         Try
 
@@ -151,7 +152,10 @@ Public Class ERPInterfaceManager
         Try
 
             ' Starts a hidden Excel instance through late binding. The instance is kept in a field
-            ' and quit when the form closes.
+            ' and quit when the form closes, or when another file is opened: the one before is
+            ' closed and its instance quit first.
+            If oXLSWorkBook IsNot Nothing Then oXLSWorkBook.Close() : oXLSWorkBook = Nothing
+            If oXLSApplication IsNot Nothing Then oXLSApplication.Quit()
             oXLSApplication = CreateObject("Excel.Application")
             oXLSApplication.Visible = False
 
@@ -232,7 +236,7 @@ Public Class ERPInterfaceManager
     Private Sub CmbExcelSheet_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CmbExcelSheet.SelectedIndexChanged
         ReadDataFromExcelFile()
         Try
-            If strArrayColumnHeaders IsNot Nothing Or strArrayColumnHeaders.Length > 0 Then
+            If strArrayColumnHeaders IsNot Nothing AndAlso strArrayColumnHeaders.Length > 0 Then
                 ChkListBoxSelectColumn.Items.Clear()
                 Dim isChecked As Boolean = True
                 ' ReadDataFromExcelFile normally leaves the button showing "SelectAll", so the
@@ -407,11 +411,12 @@ Public Class ERPInterfaceManager
         Try
             Dim XmlSerializer = New Xml.Serialization.XmlSerializer(GetType(ERPPropertiesList))
             Dim strXmlFilename As String = GetXMLPath(TxtExcelPath.Text)
-            Dim objStreamReader As New StreamReader(strXmlFilename, System.Text.Encoding.UTF8)
-            Dim oERPPropertiesList As ERPPropertiesList = XmlSerializer.Deserialize(objStreamReader)
-            objStreamReader.Close()
-            XmlSerializer = Nothing
-            Return oERPPropertiesList
+            Using objStreamReader As New StreamReader(strXmlFilename, System.Text.Encoding.UTF8)
+                Dim oERPPropertiesList As ERPPropertiesList = XmlSerializer.Deserialize(objStreamReader)
+                objStreamReader.Close()
+                XmlSerializer = Nothing
+                Return oERPPropertiesList
+            End Using
         Catch ex As Exception
             Return Nothing
         End Try
