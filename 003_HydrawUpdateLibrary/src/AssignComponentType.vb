@@ -41,6 +41,7 @@ Public Class AssignComponentType
             Me.dgvComponentTypes.SelectedRows(0).Cells(1).Value = CompTypeFrm.SelectedItem
         End If
 
+        CompTypeFrm.Dispose()
         CompTypeFrm = Nothing
 
         ' Any row still empty keeps OK disabled, so OK can only return a full set of assignments.
@@ -70,6 +71,7 @@ Public Class AssignComponentType
                 ' AssignedCompTypes makes Add throw.
                 AssignedCompTypes.Add(mComponentData.GetCompTypeIDFromCompType(mCompTypeID, ApplicationID), mComponentType)
             Next
+            mComponentData.Dispose()
             Return True
         Else
             Return False

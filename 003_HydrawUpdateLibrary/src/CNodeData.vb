@@ -76,22 +76,24 @@ Friend Class CNodeData
         mHyDrawGenData = New HyDrawDataManger.HyDrawGenData("", Nothing, 0)
         mComponentData = New HyDrawDataManger.ComponentData("", Nothing, 0)
 
-        For i As Integer = 0 To mTable.Rows.Count - 1
-            strPath = mTable.Rows(i).Item("Path")
-            strSymbolType = mHyDrawGenData.GetApplicationName(CInt(mTable.Rows(i).Item("ApplicationID")))
-            strCompType = mComponentData.GetCompTypeFromCompTypeID(CInt(mTable.Rows(i).Item("ComponentTypeID")))
-            mResult = True
-        Next
+        Try
+            For i As Integer = 0 To mTable.Rows.Count - 1
+                strPath = mTable.Rows(i).Item("Path")
+                strSymbolType = mHyDrawGenData.GetApplicationName(CInt(mTable.Rows(i).Item("ApplicationID")))
+                strCompType = mComponentData.GetCompTypeFromCompTypeID(CInt(mTable.Rows(i).Item("ComponentTypeID")))
+                mResult = True
+            Next
+        Finally
+            mTable = Nothing
+            mLibraryData.Dispose()
+            mLibraryData = Nothing
 
-        mTable = Nothing
-        mLibraryData.Dispose()
-        mLibraryData = Nothing
+            mHyDrawGenData.Dispose()
+            mHyDrawGenData = Nothing
 
-        mHyDrawGenData.Dispose()
-        mHyDrawGenData = Nothing
-
-        mComponentData.Dispose()
-        mComponentData = Nothing
+            mComponentData.Dispose()
+            mComponentData = Nothing
+        End Try
 
         Return mResult
     End Function
