@@ -171,7 +171,14 @@ Public Class fManageSymbolLibrary
                         ' new folder. Example: "A" to "B" moves ...\A to ...\B, then
                         ' ...\B\MenuData\A.mdb to ...\B\MenuData\B.mdb.
                         System.IO.Directory.Move(oUtil.SymbolLibraryPath & "\" & oldLibName, oUtil.SymbolLibraryPath & "\" & newLibName)
-                        Rename(oUtil.SymbolLibraryPath & "\" & newLibName & "\MenuData\" & oldLibName & ".mdb", oUtil.SymbolLibraryPath & "\" & newLibName & "\MenuData\" & newLibName & ".mdb")
+                        Try
+                            Rename(oUtil.SymbolLibraryPath & "\" & newLibName & "\MenuData\" & oldLibName & ".mdb", oUtil.SymbolLibraryPath & "\" & newLibName & "\MenuData\" & newLibName & ".mdb")
+                        Catch
+                            ' When the file cannot follow, the folder goes back, so the library
+                            ' stays as the catalogue has it.
+                            System.IO.Directory.Move(oUtil.SymbolLibraryPath & "\" & newLibName, oUtil.SymbolLibraryPath & "\" & oldLibName)
+                            Throw
+                        End Try
                     End If
                     ' The parent combo was set to the selected library's parent. An ID above 0
                     ' stores the parent's path; otherwise the library's own name is the path, as

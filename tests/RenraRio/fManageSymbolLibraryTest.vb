@@ -69,13 +69,20 @@ Public Class fManageSymbolLibraryTest
     Public Sub AUserLibraryIsRenamedAndDeletedWithItsFiles()
         Open(False, "", False)
         ManageLibraries(Sub() Add("Mine", "None"))
+        Dim RenameMine As Action(Of Integer) = Sub(Messages)
+                                                   CType(Item(oDialog, "ListLibraries"), ListBox).SelectedItem = "Mine"
+                                                   CType(Item(oDialog, "TextBoxLibraryName"), TextBox).Text = "Yours"
+                                                   For i As Integer = 1 To Messages : Answer(DialogResult.Yes) : Next
+                                                   CType(Item(oDialog, "ButtonRename"), Button).PerformClick()
+                                               End Sub
+        ' Without its file the rename is refused (a second message) and the library stays as it was.
+        File.Move(DataPath & "/Mine/MenuData/Mine.mdb", DataPath & "/Mine.mdb")
+        ManageLibraries(Sub() RenameMine(2))
+        Assert.Equal("Standard< SubSys< Mine<", Catalogue())
+        Assert.True(Directory.Exists(DataPath & "/Mine/MenuData"))
+        File.Move(DataPath & "/Mine.mdb", DataPath & "/Mine/MenuData/Mine.mdb")
         CType(Item(UI, "cmboLibrary"), ComboBox).SelectedItem = "Mine"
-        ManageLibraries(Sub()
-                            CType(Item(oDialog, "ListLibraries"), ListBox).SelectedItem = "Mine"
-                            CType(Item(oDialog, "TextBoxLibraryName"), TextBox).Text = "Yours"
-                            Answer(DialogResult.Yes)
-                            CType(Item(oDialog, "ButtonRename"), Button).PerformClick()
-                        End Sub)
+        ManageLibraries(Sub() RenameMine(1))
         Assert.Equal("Standard< SubSys< Yours<", Catalogue())
         Assert.True(File.Exists(DataPath & "/Yours/MenuData/Yours.mdb"))
         Assert.Equal("Yours", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
