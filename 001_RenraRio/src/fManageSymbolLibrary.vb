@@ -284,7 +284,7 @@ Public Class fManageSymbolLibrary
             Dim libName As String = ListLibraries.Text
             ' Storage is removed before the catalogue record; if removing storage throws, the
             ' record is kept.
-            If Not TextBoxLibraryName.Text.Trim = String.Empty Then
+            If Not libName.Trim = String.Empty Then
                 If oUtil Is Nothing Then
                     oUtil = New HyDrawLibraryManager_Utility.CUtility
                 End If

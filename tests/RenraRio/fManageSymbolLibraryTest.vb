@@ -90,6 +90,8 @@ Public Class fManageSymbolLibraryTest
         Assert.Equal("Yours", CType(Item(UI, "cmboLibrary"), ComboBox).Text)
         ManageLibraries(Sub()
                             CType(Item(oDialog, "ListLibraries"), ListBox).SelectedItem = "Yours"
+                            ' An emptied name box leaves Delete enabled; the files go all the same.
+                            CType(Item(oDialog, "TextBoxLibraryName"), TextBox).Text = ""
                             Answer(DialogResult.Yes)
                             CType(Item(oDialog, "ButtonDelete"), Button).PerformClick()
                         End Sub)
