@@ -88,7 +88,7 @@ Partial Public Class SymbolLibraryUI
                                     MsgBox(oResManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"), MsgBoxStyle.Information, DIALOUGEMESSAGE)
                                     ' On every cancelled path, DragSelectedNode's image is reset
                                     ' to index 0, the same as DragLeave does.
-                                    oLibData = Nothing
+                                    oLibData.Dispose() : oLibData = Nothing
                                     If Not DragSelectedNode Is Nothing Then
                                         DragSelectedNode.ImageIndex = 0
                                     End If
@@ -96,7 +96,7 @@ Partial Public Class SymbolLibraryUI
                                 End If
                             End If
                         Else
-                            oLibData = Nothing
+                            oLibData.Dispose() : oLibData = Nothing
                             If Not DragSelectedNode Is Nothing Then
                                 DragSelectedNode.ImageIndex = 0
                             End If
@@ -106,8 +106,7 @@ Partial Public Class SymbolLibraryUI
 
                 End If
             End If
-            ' Only paths that fall through to here dispose oLibData. The Exit Sub branches only
-            ' set it to Nothing.
+            ' The Exit Sub branches above dispose oLibData themselves.
             oLibData.Dispose()
             oLibData = Nothing
         Catch ex As Exception
@@ -171,6 +170,7 @@ Partial Public Class SymbolLibraryUI
             Dim original_left As Integer = rect.Left
             Dim PB_Brush As New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(PB_Brush, rect)
+            PB_Brush.Dispose()
             rect.X = rect.X - 35
         End If
         If (e.Node.Nodes.Count > 0) Then
@@ -191,7 +191,9 @@ Partial Public Class SymbolLibraryUI
                 ' while it has an outstanding HDC.
                 Dim hdc = gctEx.GetHdc()    ' a pointer to an HDC
                 gctEx.ReleaseHdc()
+                gctEx.Dispose()
                 e.Graphics.DrawImage(bmEx, ptImg)
+                bmEx.Dispose()
 
                 Dim ptImg2 As Point = New Point(rect.Location.X + 17, rect.Location.Y + 2)
                 Dim bmEx2 As Image
@@ -203,7 +205,9 @@ Partial Public Class SymbolLibraryUI
                 gctEx = Graphics.FromImage(bmEx2)
                 hdc = gctEx.GetHdc()    ' a pointer to an HDC
                 gctEx.ReleaseHdc()
+                gctEx.Dispose()
                 e.Graphics.DrawImage(bmEx2, ptImg2)
+                bmEx2.Dispose()
 
 
                 Dim nodeFont As Font = e.Node.NodeFont
@@ -227,6 +231,7 @@ Partial Public Class SymbolLibraryUI
                     bmEx2 = My.Resources.Closed_standing_folder_64_32_24_16
                 End If
                 e.Graphics.DrawImage(bmEx2, ptImg2)
+                bmEx2.Dispose()
                 Dim nodeFont As Font = e.Node.NodeFont
                 If (nodeFont Is Nothing) Then nodeFont = TreeViewHyDwExplorer.Font
                 Dim foreBrush As Brush = SystemBrushes.WindowText
