@@ -429,6 +429,7 @@ Partial Public Class SymbolLibraryUI
             ' The image is cropped into a new Bitmap while the stream is still open, because GDI+
             ' reads from the stream for the lifetime of the image built on it.
             Dim imgCropped As Bitmap = RemoveWhiteSpaceFromImage(img)
+            img.Dispose()
             strmImgLarge.Close()
             strmImgLarge.Dispose()
 
@@ -436,6 +437,7 @@ Partial Public Class SymbolLibraryUI
         Catch ex As Exception
             'do nothing. Eat all the exceptions.
         Finally
+            If strmImgLarge IsNot Nothing Then strmImgLarge.Dispose()
             strmImgLarge = Nothing
         End Try
     End Function
@@ -483,10 +485,11 @@ Partial Public Class SymbolLibraryUI
                         newDwgName = System.IO.Path.GetFileNameWithoutExtension(createdGifName)
 
                     End If
-                    ' Only the first pasted symbol computes a position and shifts the following
-                    ' items by the total count; the rest take consecutive orders. For example,
-                    ' with a first order of 6 and three symbols, they get 6, 7 and 8.
-                    If pastedCnt = 0 Then
+                    ' Only the first symbol to get here computes a position and shifts the
+                    ' following items by the total count; the rest take consecutive orders, also
+                    ' when that first one then fails to paste. For example, with a first order of
+                    ' 6 and three symbols, they get 6, 7 and 8.
+                    If firstGifIndx < 0 Then
                         firstGifIndx = UpdateListViewItemsOrder(copiedSymbolsGif.Count, pastedAfterItem)
                         firstPastedGif = If(cutSymbol = 0, createdGifName, copiedDgmName)
                     Else
@@ -498,7 +501,7 @@ Partial Public Class SymbolLibraryUI
                     If firstGifIndx >= 0 Then
                         If cutSymbol = 0 Then
 
-                            Dim selectedRow As DataRow() = dtSymbol.Select("DrawingName = '" & dwgName & "'")
+                            Dim selectedRow As DataRow() = dtSymbol.Select("DrawingName = '" & dwgName.Replace("'", "''") & "'")
 
                             oDataLayer.CheckMissingColumnAndInsertNew()
                             Dim ModifiedBy As String = String.Empty
@@ -606,7 +609,7 @@ Partial Public Class SymbolLibraryUI
             If lastItemIndx > -1 Then
                 If selectedItem IsNot Nothing Then
                     bound = getItemBounds(selectedItem)
-                    dRow = dtSymbol.Select("DrawingName = '" & System.IO.Path.GetFileNameWithoutExtension(selectedItem.Tag.ToString) & "'")
+                    dRow = dtSymbol.Select("DrawingName = '" & System.IO.Path.GetFileNameWithoutExtension(selectedItem.Tag.ToString).Replace("'", "''") & "'")
                     If Not String.IsNullOrWhiteSpace(dRow(0)("DisplayOrder").ToString) Then
                         ' Dropping on the left half of the anchor takes its place: with
                         ' DisplayOrder 5 the result is 5, and the anchor itself moves to 5 +
@@ -652,7 +655,7 @@ Partial Public Class SymbolLibraryUI
                             newIndex = displyOrder + 1
                             nxtItemIndx = lastItemIndx + 1
                         Else
-                            dRow = dtSymbol.Select("DrawingName = '" & System.IO.Path.GetFileNameWithoutExtension(ListViewHyDwExplorer.Items(nxtItemIndx).Tag.ToString) & "'")
+                            dRow = dtSymbol.Select("DrawingName = '" & System.IO.Path.GetFileNameWithoutExtension(ListViewHyDwExplorer.Items(nxtItemIndx).Tag.ToString).Replace("'", "''") & "'")
                             If String.IsNullOrWhiteSpace(dRow(0)("DisplayOrder").ToString) Then
                                 newIndex = nxtItemIndx
                             Else
@@ -680,7 +683,7 @@ Partial Public Class SymbolLibraryUI
                 Dim itemTag As String = ListViewHyDwExplorer.Items(Itm1).Tag.ToString
                 itemTag = System.IO.Path.GetFileNameWithoutExtension(itemTag)
 
-                dRow = dtSymbol.Select("DrawingName = '" & itemTag & "'")
+                dRow = dtSymbol.Select("DrawingName = '" & itemTag.Replace("'", "''") & "'")
                 Dim newOrder As Integer
                 ' Items without a stored order are shifted from their list position. For example,
                 ' item 3 with two pasted symbols gets 5.
@@ -699,12 +702,13 @@ Partial Public Class SymbolLibraryUI
     End Function
 
     Private Function getItemBounds(ByVal item As ListViewItem) As RectangleF
-        Dim img As Bitmap = GetItemImage(item.Tag.ToString)
-        If img IsNot Nothing Then
-            Return img.GetBounds(GraphicsUnit.Display)
-        Else
-            Return item.Bounds
-        End If
+        Using img As Bitmap = GetItemImage(item.Tag.ToString)
+            If img IsNot Nothing Then
+                Return img.GetBounds(GraphicsUnit.Display)
+            Else
+                Return item.Bounds
+            End If
+        End Using
     End Function
 
     Private Sub SelectPastedItems(ByVal firstPastedGif As String)
@@ -760,7 +764,8 @@ Partial Public Class SymbolLibraryUI
             ' When the found edges give a negative or out-of-range rectangle, Clone throws and the
             ' uncropped copy is returned.
             Dim cropRect As New Rectangle(xMin, yMin, xMax - xMin, yMax - yMin)
-            Return bmpFromImg.Clone(cropRect, bmpFromImg.PixelFormat)
+            RemoveWhiteSpaceFromImage = bmpFromImg.Clone(cropRect, bmpFromImg.PixelFormat)
+            bmpFromImg.Dispose()
         Catch ex As Exception
             Return bmpFromImg
         End Try
