@@ -213,9 +213,9 @@ Partial Public Class SymbolLibraryUI
         ' the outputs unchanged.
         If oHyDrGenData.oConn.State = ConnectionState.Closed Then Exit Sub
         Dim oCompData As ComponentData = New ComponentData
-        If oCompData.oConn.State = ConnectionState.Closed Then Exit Sub
+        If oCompData.oConn.State = ConnectionState.Closed Then oHyDrGenData.Dispose() : Exit Sub
         Dim oLibData As LibrariesData = New LibrariesData(strDatabasePath)
-        If oLibData.oConn.State = ConnectionState.Closed Then Exit Sub
+        If oLibData.oConn.State = ConnectionState.Closed Then oCompData.Dispose() : oHyDrGenData.Dispose() : Exit Sub
         Dim oSymbolDetails As DataTable = oLibData.GetSymbolDetailsByDrawingName(strDrawingName)
         ' The library data is disposed as soon as its rows are read.
         oLibData.Dispose() : oLibData = Nothing
@@ -370,8 +370,9 @@ Partial Public Class SymbolLibraryUI
     End Sub
 
     Private Function ReadDefaultLibrary() As String
-        Dim oHyDrGenData As New HyDrawGenData
-        Return oHyDrGenData.GetDefaultLibrary()
+        Using oHyDrGenData As New HyDrawGenData
+            Return oHyDrGenData.GetDefaultLibrary()
+        End Using
     End Function
 
     Private Sub tsbDeleteFolder_Click(sender As System.Object, e As System.EventArgs) Handles tsbDeleteFolder.Click, tsmDeleteFolder.Click

@@ -47,6 +47,7 @@ Public Class fManageSymbolLibrary
 
         Dim oCData As HyDrawDataManger.ComponentData = New HyDrawDataManger.ComponentData
         If oCData.oConn.State = ConnectionState.Closed Then
+            oCData.Dispose() : comboManufacturers.Enabled = False
             Exit Sub
         End If
         Dim oDT As DataTable = oCData.GetManufacturersWithComponentData
@@ -366,6 +367,7 @@ Public Class fManageSymbolLibrary
                 lblImportStatus.Visible = True
                 Dim oCData As HyDrawDataManger.ComponentData = New HyDrawDataManger.ComponentData
                 If oCData.oConn.State = ConnectionState.Closed Then
+                    oCData.Dispose() : lblImportStatus.Visible = False
                     Exit Sub
                 End If
                 Dim oDT As DataTable = oCData.GetSymbolsLinkedToManufacturer(manufacturers, libID)
