@@ -28,13 +28,13 @@ Public Class Accessories
 
     Default Public Property Item(ByVal NameID As String) As Accessory
         Get
-            Return CType(List(GetIndexByNameID(NameID)), Accessory)
+            Return CType(List(IndexOfNameID(NameID)), Accessory)
         End Get
         Set(ByVal Value As Accessory)
             AddHandler Value.MdoelDataValueChanged, AddressOf Me.HandleModelDataValueChanged
             AddHandler Value.MdoelDataEditValueInvoked, AddressOf Me.HandleModelDataEditValueInvoked
             AddHandler Value.ItemIDChanged, AddressOf Me.HandleItemIDChanged
-            List(GetIndexByNameID(NameID)) = Value
+            List(IndexOfNameID(NameID)) = Value
         End Set
     End Property
 
@@ -87,9 +87,7 @@ Public Class Accessories
     End Function
 
     ''' <summary>
-    ''' Same search as GetIndex but on NameID. The string indexer also uses it, so lookup is by
-    ''' position, not equality: it yields the first accessory whose name does not test greater. On
-    ''' an empty list the index is 0 and the access throws.
+    ''' Same search as GetIndex but on NameID: the first accessory whose name does not test greater.
     ''' </summary>
     Private Function GetIndexByNameID(ByVal NameID As String) As Integer
         Dim SortCount As Integer = Count
@@ -105,6 +103,16 @@ Public Class Accessories
             Next
             Return SortCount
         End If
+    End Function
+
+    ''' <summary>
+    ''' The index of the accessory with this name, or -1 (the string indexer then throws).
+    ''' </summary>
+    Private Function IndexOfNameID(ByVal NameID As String) As Integer
+        For index As Integer = 0 To Count - 1
+            If List.Item(index).NameID = NameID Then Return index
+        Next
+        Return -1
     End Function
 
     Public Sub Sort(Optional ByVal ItemIDSort As Boolean = False)

@@ -17,6 +17,8 @@ Public Class AccessoriesTest
         Assert.Equal({"AccessoryID1=V-10", "AccessoryID2=V-9", "AccessoryID8=V-2", "AccessoryID9=V-1"}, NameIDs(oAccessories))
         oAccessories.Sort(True)
         Assert.Equal({"AccessoryID9=V-1", "AccessoryID8=V-2", "AccessoryID2=V-9", "AccessoryID1=V-10"}, NameIDs(oAccessories))
+        ' By name the accessory of that name is found, whatever the order.
+        Assert.Equal("V-9", oAccessories("AccessoryID2").ItemID.Value)
         oAccessories.Sort()
         Assert.Equal("AccessoryID1=V-10", NameIDs(oAccessories)(0))
 
