@@ -162,8 +162,10 @@ Module PublicModule
                         Dim arr2() As Char = s2.ToCharArray()
                         ' Reached when text and magnitude tie, e.g. "P-10" against "P10". The
                         ' third character of each original tag decides ('1' against '0' returns
-                        ' True), so both tags need at least three characters here.
-                        If IsNumeric(arr1(2)) And IsNumeric(arr2(2)) Then
+                        ' True); a tag shorter than that is compared whole.
+                        If arr1.Length < 3 Or arr2.Length < 3 Then
+                            Return UCase(s1) > UCase(s2)
+                        ElseIf IsNumeric(arr1(2)) And IsNumeric(arr2(2)) Then
                             If Math.Abs(CDbl(arr1(2).ToString())) > Math.Abs(CDbl(arr2(2).ToString())) Then
                                 Return True
                             Else

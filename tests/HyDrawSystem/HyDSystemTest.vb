@@ -48,6 +48,8 @@ Public Class HyDSystemTest
         Assert.Equal(sExpected, oSystem.Components.Cast(Of HyDrawSystem.Component).Select(Function(o) o.Symbol.ItemID.Value))
         Assert.Equal(sExpected, oSystem.Envelopes.Cast(Of HyDrawSystem.Envelope).Select(Function(o) o.Symbol.ItemID.Value))
         Assert.Equal(sExpected, oSystem.Accessories.Cast(Of HyDrawSystem.Accessory).Select(Function(o) o.ItemID.Value))
+        ' The variant that settles a tie on the third characters: short tags tie too.
+        Assert.Equal({True, False, False}, {HyDrawSystem.PublicModule.IsGreaterInPosition_N("P-10", "P10"), HyDrawSystem.PublicModule.IsGreaterInPosition_N("P1", "P1"), HyDrawSystem.PublicModule.IsGreaterInPosition_N("P-1", "P1")})
     End Sub
 
     <Fact>
