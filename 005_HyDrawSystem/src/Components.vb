@@ -71,6 +71,7 @@ Public Class Components
             Item = CType(List(index), Component)
         End Get
         Set(ByVal Value As Component)
+            RemoveItemHandlers(CType(List(index), Component))
             AddHandler Value.BalloonTypeChanged, AddressOf Me.HandleBalloonTypeChanged
             AddHandler Value.SymbolTypeChanged, AddressOf Me.HandleSymbolTypeChanged
             AddHandler Value.DesignDataValeChanged, AddressOf Me.HandleDesignDataValeChanged
@@ -116,6 +117,23 @@ Public Class Components
                 Exit Sub
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Takes this collection's handlers off a component that leaves it, so its changes are no
+    ''' longer passed on.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As Component)
+        RemoveHandler Item.BalloonTypeChanged, AddressOf Me.HandleBalloonTypeChanged
+        RemoveHandler Item.SymbolTypeChanged, AddressOf Me.HandleSymbolTypeChanged
+        RemoveHandler Item.DesignDataValeChanged, AddressOf Me.HandleDesignDataValeChanged
+        RemoveHandler Item.DisplayStateChanged, AddressOf Me.HandleDisplayStateChanged
+        RemoveHandler Item.ItemIDChanged, AddressOf Me.HandleItemIDChanged
+        RemoveHandler Item.AssemblyIDChanged, AddressOf Me.HandleAssemblyIDChanged
+        RemoveHandler Item.ModelDataValeChanged, AddressOf Me.HandleModelDataValueChanged
+        RemoveHandler Item.ModelDataEditValeInvoked, AddressOf Me.HandleModelDataEditValueInvoked
+        RemoveHandler Item.AccesryModelDataChanged, AddressOf Me.HandleAccessoriesMdoelDataValueChanged
+        RemoveHandler Item.AccesryItemIDChanged, AddressOf Me.HandleAccessoriesItemIDChanged
     End Sub
 
     ''' <summary>

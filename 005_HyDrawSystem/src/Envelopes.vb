@@ -56,7 +56,8 @@ Public Class Envelopes
         Return Li
     End Function
     ''' <summary>
-    ''' The setter places value at the given index as is. It does not re-sort.
+    ''' The setter places value at the given index as is. It does not re-sort. The envelope it
+    ''' replaces no longer passes on its changes.
     ''' </summary>
     Default Public Property Item(ByVal index As Integer) As Envelope
         Get
@@ -64,6 +65,7 @@ Public Class Envelopes
         End Get
         Set(ByVal value As Envelope)
 
+            RemoveItemHandlers(List.Item(index))
             AddHandler value.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
             AddHandler value.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
             AddHandler value.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
@@ -105,6 +107,21 @@ Public Class Envelopes
         Next
     End Sub
 
+
+    ''' <summary>
+    ''' Takes this collection's handlers off an envelope that leaves it.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As HyDrawSystem.Envelope)
+        RemoveHandler Item.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
+        RemoveHandler Item.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
+        RemoveHandler Item.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
+        RemoveHandler Item.DisplayStateChanged, AddressOf HandleDisplayStateChanged
+        RemoveHandler Item.ItemIDChanged, AddressOf HandleItemIDChanged
+        RemoveHandler Item.AssemblyIDChanged, AddressOf HandleAssemblyIDChanged
+        RemoveHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
+        RemoveHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
+        RemoveHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
+    End Sub
 
     ''' <summary>
     ''' Every relay below keeps the envelope in ObjectChanged and sends the event with Me as sender.

@@ -90,6 +90,28 @@ Public Class HyDSystemTest
     End Sub
 
     <Fact>
+    Public Sub PassesOnOnlyTheChangesOfTheItemNowAtAnIndex()
+        Dim oComponents As New HyDrawSystem.Components, oEnvelopes As New HyDrawSystem.Envelopes
+        Dim oOld As New HyDrawSystem.Component, oNew As New HyDrawSystem.Component
+        Dim oOldEnvelope As New HyDrawSystem.Envelope, oNewEnvelope As New HyDrawSystem.Envelope
+        oComponents.Add(oOld)
+        oEnvelopes.Add(oOldEnvelope)
+        Dim sSeen As New List(Of String)
+        AddHandler oComponents.ItemIDChanged, Sub(s, e) sSeen.Add(e.PropertyChanged.Value)
+        AddHandler oEnvelopes.ItemIDChanged, Sub(s, e) sSeen.Add(e.PropertyChanged.Value)
+        ' Replaced, then written back after an edit.
+        For i As Integer = 1 To 2
+            oComponents(0) = oNew
+            oEnvelopes(0) = oNewEnvelope
+        Next
+        oOld.Symbol.ItemID.Value = "P-1"
+        oOldEnvelope.Symbol.ItemID.Value = "E-1"
+        oNew.Symbol.ItemID.Value = "P-2"
+        oNewEnvelope.Symbol.ItemID.Value = "E-2"
+        Assert.Equal({"P-2", "E-2"}, sSeen)
+    End Sub
+
+    <Fact>
     Public Sub ListsAnItemsRowsWithTheirConvertersAndEditors()
         Dim oPort As New HyDrawSystem.Port
         oPort.LinkedData.LinkedGeometries = New HyDrawSystem.LinkedDocuments
