@@ -104,11 +104,11 @@ Partial Public Class Editproperties
 
     Public Property PropertyVisible As Boolean
         Get
-            ' True means the grid panel is collapsed.
-            Return PropSplContainer.Panel2Collapsed
+            ' True means the grid panel is shown, not collapsed.
+            Return Not PropSplContainer.Panel2Collapsed
         End Get
         Set(ByVal value As Boolean)
-            PropSplContainer.Panel2Collapsed = value
+            PropSplContainer.Panel2Collapsed = Not value
         End Set
     End Property
 

@@ -34,6 +34,9 @@ Public Class EditpropertiesTest
             Click(oPanel, "DeleteButton")
             Assert.Equal({"Fetch", "Delete Symbol"}, sRaised)
             Assert.Equal(4, oRows.Count)
+            Assert.True(oPanel.PropertyVisible)
+            oPanel.PropertyVisible = False
+            Assert.False(oPanel.propgrid.Visible Or oPanel.PropertyVisible)
         End Using
     End Sub
 
