@@ -381,12 +381,12 @@ Friend Class ModelDataDescriptor
     End Sub
 
     ''' <summary>
-    ''' This overload does not store DisplayName, so the row's name stays empty and the
-    ''' description holds only the localized Edit text.
+    ''' The same row without attributes.
     ''' </summary>
     Sub New(ByRef PropModelData As ModelData, ByVal DisplayName As String)
         MyBase.New(PropModelData.ToString, Nothing)
         varModelData = PropModelData
+        strDiaplayName = DisplayName
         oResManager = New ResManager
     End Sub
 

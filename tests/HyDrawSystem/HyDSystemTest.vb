@@ -133,6 +133,7 @@ Public Class HyDSystemTest
         oRows = System.ComponentModel.TypeDescriptor.GetProperties(oSystem.Components)
         Assert.Equal({"Component [1]", "P-2"}, {oRows(0).DisplayName, oRows(1).DisplayName})
         Assert.Equal("{ M1 }", oRows(0).Converter.ConvertToString(oRows(0).GetValue(oSystem.Components)))
+        Assert.Equal("Model data", New HyDrawSystem.ModelDataDescriptor(oComp.ModelData, "Model data").DisplayName)
         oRows = System.ComponentModel.TypeDescriptor.GetProperties(oSystem.MiscComponents)
         Assert.Equal("Filter", oRows(0).Converter.ConvertToString(oRows(0).GetValue(oSystem.MiscComponents)))
 
