@@ -19,6 +19,7 @@ Public Class Accessories
             Return CType(List(index), Accessory)
         End Get
         Set(ByVal Value As Accessory)
+            RemoveItemHandlers(List(index))
             AddHandler Value.MdoelDataValueChanged, AddressOf Me.HandleModelDataValueChanged
             AddHandler Value.MdoelDataEditValueInvoked, AddressOf Me.HandleModelDataEditValueInvoked
             AddHandler Value.ItemIDChanged, AddressOf Me.HandleItemIDChanged
@@ -31,6 +32,7 @@ Public Class Accessories
             Return CType(List(IndexOfNameID(NameID)), Accessory)
         End Get
         Set(ByVal Value As Accessory)
+            RemoveItemHandlers(List(IndexOfNameID(NameID)))
             AddHandler Value.MdoelDataValueChanged, AddressOf Me.HandleModelDataValueChanged
             AddHandler Value.MdoelDataEditValueInvoked, AddressOf Me.HandleModelDataEditValueInvoked
             AddHandler Value.ItemIDChanged, AddressOf Me.HandleItemIDChanged
@@ -163,7 +165,19 @@ Public Class Accessories
         Next
     End Sub
 
+    ''' <summary>
+    ''' Takes this collection's handlers off an accessory that leaves it.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As Accessory)
+        RemoveHandler Item.MdoelDataValueChanged, AddressOf Me.HandleModelDataValueChanged
+        RemoveHandler Item.MdoelDataEditValueInvoked, AddressOf Me.HandleModelDataEditValueInvoked
+        RemoveHandler Item.ItemIDChanged, AddressOf Me.HandleItemIDChanged
+    End Sub
+
     Public Sub RemoveAll()
+        For Each Item As Accessory In List
+            RemoveItemHandlers(Item)
+        Next
         List.Clear()
     End Sub
 
@@ -173,6 +187,7 @@ Public Class Accessories
     Public Sub RemoveItem(ByVal Item As Accessory)
         Try
             List.Remove(Item)
+            RemoveItemHandlers(Item)
             UpdateAccessoryIndex(Item)
         Catch ex As Exception
         End Try
@@ -181,6 +196,7 @@ Public Class Accessories
     Public Sub RemoveItem(ByVal Item As Accessory, ByVal UpdateIndex As Boolean)
         Try
             List.Remove(Item)
+            RemoveItemHandlers(Item)
             If UpdateIndex = True Then
                 UpdateAccessoryIndex(Item)
             End If

@@ -111,6 +111,7 @@ Public Class Components
         Dim vntObject As Object
         For Each vntObject In List
             If vntObject.Symbol.ShapeID = SymbolNameID Then
+                RemoveItemHandlers(vntObject)
                 List.Remove(vntObject)
                 ' Leaving the loop right after Remove is needed because the enumerator would throw
                 ' on its next step once the list has changed.

@@ -30,7 +30,8 @@ Public Class Connections
         End Get
         Set(ByVal value As Connection)
             ' The incoming connection gets the same subscriptions as in Add, so a replaced slot
-            ' keeps passing on its changes.
+            ' keeps passing on its changes; the connection it replaces no longer does.
+            RemoveItemHandlers(List(index))
             AddHandler value.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
             AddHandler value.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
             AddHandler value.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
@@ -73,10 +74,26 @@ Public Class Connections
                 ' Leaving the loop right after the removal is required, since the enumerator would
                 ' throw on its next step once the list has changed. Only the first matching
                 ' connection is removed.
+                RemoveItemHandlers(item2)
                 List.Remove(item2)
                 Exit Sub
             End If
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Takes this collection's handlers off a connection that leaves it.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As Connection)
+        RemoveHandler Item.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
+        RemoveHandler Item.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
+        RemoveHandler Item.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
+        RemoveHandler Item.DisplayStateChanged, AddressOf HandleDisplayStateChanged
+        RemoveHandler Item.ItemIDChanged, AddressOf HandleItemIDChanged
+        RemoveHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
+        RemoveHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
+        RemoveHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
+        RemoveHandler Item.PhysicalConnectionChanged, AddressOf HandlePhysicalConnectionChanged
     End Sub
 
     ''' <summary>

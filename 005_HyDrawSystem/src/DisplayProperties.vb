@@ -63,6 +63,7 @@ Public Class DisplayProperties
             Dim i As Integer
             For i = 0 To List.Count - 1
                 If List.Item(i).InternalName = InternalName Then
+                    RemoveHandler CType(List.Item(i), DisplayPropertySpec).DisplayStateChanged, AddressOf HandleDisplayStateChanged
                     AddHandler value.DisplayStateChanged, AddressOf HandleDisplayStateChanged
                     List.Item(i) = value
 
@@ -82,7 +83,8 @@ Public Class DisplayProperties
         End Get
         Set(ByVal value As DisplayPropertySpec)
             ' Subscribe before storing so state changes on the new spec reach
-            ' PropertyDisplayStateChanged.
+            ' PropertyDisplayStateChanged, and no longer those on the spec it replaces.
+            RemoveHandler CType(List.Item(index), DisplayPropertySpec).DisplayStateChanged, AddressOf HandleDisplayStateChanged
             AddHandler value.DisplayStateChanged, AddressOf HandleDisplayStateChanged
             List.Item(index) = value
         End Set

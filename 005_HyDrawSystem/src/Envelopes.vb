@@ -99,6 +99,7 @@ Public Class Envelopes
     Public Sub RemoveItembyNameID(ByVal SymbolNameID As String)
         For Each item As Object In List
             If item.Symbol.ShapeID = SymbolNameID Then
+                RemoveItemHandlers(item)
                 List.Remove(item)
                 ' Leaving right after Remove is required. Continuing the For Each over a list that
                 ' has just changed would throw InvalidOperationException.

@@ -50,7 +50,8 @@ Public Class MiscComponents
         Set(ByVal Value As MiscComponent)
 
             ' A value put in through the indexer gets the same nine subscriptions as one put
-            ' in through Add.
+            ' in through Add; the item it replaces loses them.
+            RemoveItemHandlers(MyBase.List(index))
             AddHandler Value.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
             AddHandler Value.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
             AddHandler Value.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
@@ -98,6 +99,7 @@ Public Class MiscComponents
         For Each Item As Object In MyBase.List
 
             If Item.Symbol.ShapeID = SymbolNameID Then
+                RemoveItemHandlers(Item)
                 MyBase.List.Remove(Item)
                 ' Leaving right after the removal is required, because the list was changed
                 ' under the running For Each and its enumerator cannot go on.
@@ -106,6 +108,21 @@ Public Class MiscComponents
 
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' Takes this collection's nine handlers off an item that leaves it.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As MiscComponent)
+        RemoveHandler Item.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
+        RemoveHandler Item.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
+        RemoveHandler Item.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
+        RemoveHandler Item.DisplayStateChanged, AddressOf HandleDisplayStateChanged
+        RemoveHandler Item.ItemIDChanged, AddressOf HandleItemIDChanged
+        RemoveHandler Item.FerruleIDChanged, AddressOf HandleFerruleIDChanged
+        RemoveHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
+        RemoveHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
+        RemoveHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
     End Sub
     ''' <summary>
     ''' Each forwarder copies the property name and old value from the item's notice and adds

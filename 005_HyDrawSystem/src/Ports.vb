@@ -45,7 +45,21 @@ Public Class Ports
 
     Public Sub RemoveItembyNameID(ByVal SymbolNameID As String)
         Dim oPort As Port = ItembyNameID(SymbolNameID)
-        If oPort IsNot Nothing Then List.Remove(oPort)
+        If oPort IsNot Nothing Then RemoveItemHandlers(oPort) : List.Remove(oPort)
+    End Sub
+
+    ''' <summary>
+    ''' Takes this collection's handlers off a port that leaves it.
+    ''' </summary>
+    Private Sub RemoveItemHandlers(ByVal Item As Port)
+        RemoveHandler Item.BalloonTypeChanged, AddressOf HandleBalloonTypeChanged
+        RemoveHandler Item.SymbolTypeChanged, AddressOf HandleSymbolTypeChanged
+        RemoveHandler Item.DesignDataValeChanged, AddressOf HandleDesignDataValeChanged
+        RemoveHandler Item.DisplayStateChanged, AddressOf HandleDisplayStateChanged
+        RemoveHandler Item.ItemIDChanged, AddressOf HandleItemIDChanged
+        RemoveHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
+        RemoveHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
+        RemoveHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
     End Sub
 
     Private Sub HandleBalloonTypeChanged(ByVal sender As Object, ByVal e As PropertyValueChangedEventArgs)
