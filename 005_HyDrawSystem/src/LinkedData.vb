@@ -328,8 +328,8 @@ Friend Class LinkedDocumentsColConverter
 
     Public Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destType As Type) As Object
 
-        ' Only a LinkedDocuments converted to String gets an empty string here. Any other value or
-        ' target goes to ExpandableObjectConverter.
+        ' A LinkedDocuments converted to String shows its documents' descriptions in braces (empty
+        ' when it holds none). Any other value or target goes to ExpandableObjectConverter.
         If destType Is GetType(System.String) And TypeOf value Is LinkedDocuments Then
             LinkedDocsCol = CType(value, LinkedDocuments)
             Dim stMessage As New Text.StringBuilder
@@ -347,7 +347,7 @@ Friend Class LinkedDocumentsColConverter
                 Next
                 stMessage.Append("}")
             End If
-            Return String.Empty
+            Return stMessage.ToString
         Else
             Return MyBase.ConvertTo(context, culture, value, destType)
         End If

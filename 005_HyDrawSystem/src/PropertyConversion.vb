@@ -198,7 +198,7 @@ Class ComponentsColConverter
                  ByVal value As Object, _
                  ByVal destType As System.Type) As Object
 
-        If destType Is GetType(System.String) And TypeOf value Is Accessories Then
+        If destType Is GetType(System.String) And TypeOf value Is Components Then
             Return String.Empty
         Else
             Return MyBase.ConvertTo(context, culture, value, destType)
