@@ -42,7 +42,10 @@ Public Class Properties
             End If
         End Get
         Set(ByVal Value As PropertySpec)
-            ' Value must not be Nothing, because its events are wired before it is stored.
+            ' Value must not be Nothing, because its events are wired before it is stored. The
+            ' entry it replaces is unwired first.
+            RemoveHandler CType(List.Item(index), PropertySpec).ValueChanged, AddressOf HandleValueChanged
+            RemoveHandler CType(List.Item(index), PropertySpec).EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
             AddHandler Value.ValueChanged, AddressOf HandleValueChanged
             AddHandler Value.EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
             List.Item(index) = Value
@@ -70,6 +73,8 @@ Public Class Properties
             ' Every matching entry is replaced, not just the first.
             For i As Integer = 0 To List.Count - 1
                 If List.Item(i).InternalName.ToUpperInvariant() = InternalName.ToUpperInvariant() Then
+                    RemoveHandler CType(List.Item(i), PropertySpec).ValueChanged, AddressOf HandleValueChanged
+                    RemoveHandler CType(List.Item(i), PropertySpec).EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
                     AddHandler Value.ValueChanged, AddressOf HandleValueChanged
                     AddHandler Value.EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
                     List.Item(i) = Value
@@ -142,6 +147,8 @@ Public Class Properties
             If List.Item(i).InternalName = InternalName Then
                 ' The loop must stop after removing, because the entries shift down and the
                 ' upper bound was fixed when the loop began.
+                RemoveHandler CType(List.Item(i), PropertySpec).ValueChanged, AddressOf HandleValueChanged
+                RemoveHandler CType(List.Item(i), PropertySpec).EditValueFromMasterListInvoked, AddressOf HandleValueEditorInvoked
                 List.Remove(List.Item(i))
                 Exit For
             End If

@@ -96,19 +96,26 @@ Public Class HyDSystemTest
         Dim oOldEnvelope As New HyDrawSystem.Envelope, oNewEnvelope As New HyDrawSystem.Envelope
         oComponents.Add(oOld)
         oEnvelopes.Add(oOldEnvelope)
+        Dim oData As New HyDrawSystem.ModelData, oOldSpec As New HyDrawSystem.PropertySpec("Code", "Code"), oNewSpec As New HyDrawSystem.PropertySpec("Code", "Code")
+        oData.AddProperty(oOldSpec)
         Dim sSeen As New List(Of String)
         AddHandler oComponents.ItemIDChanged, Sub(s, e) sSeen.Add(e.PropertyChanged.Value)
         AddHandler oEnvelopes.ItemIDChanged, Sub(s, e) sSeen.Add(e.PropertyChanged.Value)
+        AddHandler oData.PropertyValueChanged, Sub(s, e) sSeen.Add(e.PropertyChanged.Value)
         ' Replaced, then written back after an edit.
         For i As Integer = 1 To 2
             oComponents(0) = oNew
             oEnvelopes(0) = oNewEnvelope
+            oData(If(i = 1, "code", "CODE")) = oNewSpec
+            oData(0) = oNewSpec
         Next
         oOld.Symbol.ItemID.Value = "P-1"
         oOldEnvelope.Symbol.ItemID.Value = "E-1"
+        oOldSpec.Value = "M-1"
         oNew.Symbol.ItemID.Value = "P-2"
         oNewEnvelope.Symbol.ItemID.Value = "E-2"
-        Assert.Equal({"P-2", "E-2"}, sSeen)
+        oNewSpec.Value = "M-2"
+        Assert.Equal({"P-2", "E-2", "M-2"}, sSeen)
     End Sub
 
     <Fact>
