@@ -269,22 +269,22 @@ Public Class GeometryData
 
     Public Function DeleteCategory(ByRef CategoryName As String) As Boolean
         Dim sqlCommandText As String
-        sqlCommandText = "Delete From Category Where CategoryName=" & AddQuotes(CategoryName)
-        DeleteCategory = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Delete From Category Where CategoryName=?"
+        DeleteCategory = TransactedCommandExicuteNonQuery(sqlCommandText, CategoryName)
 
     End Function
 
     Public Function UpdateCategory(ByVal CategoryID As Integer, ByVal CategoryName As String) As Boolean
         Dim sqlCommandText As String
-        sqlCommandText = "Update Category Set CategoryName=" & AddQuotes(CategoryName)
+        sqlCommandText = "Update Category Set CategoryName=?"
         sqlCommandText = sqlCommandText & " Where CategoryID=" & CategoryID
-        UpdateCategory = TransactedCommandExicuteNonQuery(sqlCommandText)
+        UpdateCategory = TransactedCommandExicuteNonQuery(sqlCommandText, CategoryName)
     End Function
 
     Public Function InsertCategory(ByVal CategoryName As String) As Boolean
         Dim sqlCommandText As String
-        sqlCommandText = "Insert Into Category(CategoryName) Values(" & AddQuotes(CategoryName) & ")"
-        InsertCategory = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Insert Into Category(CategoryName) Values(?)"
+        InsertCategory = TransactedCommandExicuteNonQuery(sqlCommandText, CategoryName)
     End Function
 
     Public Function InsertSubFolder(ByVal FolderPath As String, ByVal SubFolderPath As String, ByVal isWebFolder As Boolean) As Boolean
@@ -299,16 +299,16 @@ Public Class GeometryData
         RootFolderID = GetFolderPathID(FolderPath)
 
 
-        sqlCommandText = "Insert Into SubFolders(FolderName, FolderID) Values(" & AddQuotes(SubFolderPath) & "," & RootFolderID & ")"
+        sqlCommandText = "Insert Into SubFolders(FolderName, FolderID) Values(?," & RootFolderID & ")"
 
-        InsertSubFolder = TransactedCommandExicuteNonQuery(sqlCommandText)
+        InsertSubFolder = TransactedCommandExicuteNonQuery(sqlCommandText, SubFolderPath)
     End Function
 
     Public Function InsertFolder(ByVal FolderPath As String, ByVal isWebfolder As Boolean) As Boolean
         Dim sqlCommandText As String
-        sqlCommandText = "Insert Into FolderPath(FolderPath,isWebfolder) Values(" & AddQuotes(FolderPath) & "," & GetBooleanValue(isWebfolder) & ")"
+        sqlCommandText = "Insert Into FolderPath(FolderPath,isWebfolder) Values(?," & GetBooleanValue(isWebfolder) & ")"
 
-        InsertFolder = TransactedCommandExicuteNonQuery(sqlCommandText)
+        InsertFolder = TransactedCommandExicuteNonQuery(sqlCommandText, FolderPath)
     End Function
 
 
@@ -321,8 +321,8 @@ Public Class GeometryData
             Exit Function
         End If
 
-        sqlCommandText = "Update FolderPath set Folderpath=" & AddQuotes(newFolderPath) & " Where folderpath=" & AddQuotes(oldFolderPath)
-        UpdateFolderPath = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Update FolderPath set Folderpath=? Where folderpath=?"
+        UpdateFolderPath = TransactedCommandExicuteNonQuery(sqlCommandText, newFolderPath, oldFolderPath)
     End Function
 
 
@@ -390,15 +390,15 @@ Public Class GeometryData
         intFolderPathID = GetSubFolderPathID(FolderPath, SubfolderPath)
         strFolderPathID = CType(intFolderPathID, String)
 
-        sqlCommandText = "Insert Into CADFiles (FileName,CategoryID,subFolderID) Values(" & AddQuotes(FileName) & "," & strCategoryID & "," & strFolderPathID & ");"
-        InsertGeometry = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Insert Into CADFiles (FileName,CategoryID,subFolderID) Values(?," & strCategoryID & "," & strFolderPathID & ");"
+        InsertGeometry = TransactedCommandExicuteNonQuery(sqlCommandText, FileName)
     End Function
 
     Public Function UpdateGeometryByID(ByRef ID As Integer, ByVal FileName As String, ByVal CategoryID As Integer, ByVal SubFolderID As Integer) As Boolean
         Dim sqlCommandText As String
 
-        sqlCommandText = "Update CADFiles set filename=" & AddQuotes(FileName) & ",CategoryID=" & CategoryID & ",subFolderID=" & SubFolderID & " Where ID=" & ID
-        UpdateGeometryByID = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Update CADFiles set filename=?,CategoryID=" & CategoryID & ",subFolderID=" & SubFolderID & " Where ID=" & ID
+        UpdateGeometryByID = TransactedCommandExicuteNonQuery(sqlCommandText, FileName)
     End Function
     Public Function UpdateGeometry(ByVal OldFileName As String, ByVal FileName As String, ByVal Category As String, ByVal SubfolderPath As String, ByVal FolderPath As String, ByVal isWebFolder As Boolean) As Boolean
         Dim intFileID As Integer
@@ -415,15 +415,15 @@ Public Class GeometryData
         End If
         intFolderPathID = GetSubFolderPathID(FolderPath, SubfolderPath)
         strFolderPathID = CType(intFolderPathID, String)
-        sqlCommandText = "Update CADFiles set filename=" & AddQuotes(FileName) & ",CategoryID=" & intCategoryID & ",subFolderID=" & strFolderPathID & " Where ID=" & intFileID
-        UpdateGeometry = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Update CADFiles set filename=?,CategoryID=" & intCategoryID & ",subFolderID=" & strFolderPathID & " Where ID=" & intFileID
+        UpdateGeometry = TransactedCommandExicuteNonQuery(sqlCommandText, FileName)
     End Function
 
     Public Function UpdateGeometryByFileName(ByVal FileName As String, ByVal CategoryID As Integer, ByVal SubFolderID As Integer, ByVal oldFileName As String) As Boolean
         Dim sqlCommandText As String
 
-        sqlCommandText = "Update CADFiles set FileName=" & AddQuotes(FileName) & ",CategoryID=" & AddQuotes(CategoryID) & ",subFolderID=" & SubFolderID & " Where FileName=" & AddQuotes(oldFileName)
-        UpdateGeometryByFileName = TransactedCommandExicuteNonQuery(sqlCommandText)
+        sqlCommandText = "Update CADFiles set FileName=?,CategoryID=?,subFolderID=" & SubFolderID & " Where FileName=?"
+        UpdateGeometryByFileName = TransactedCommandExicuteNonQuery(sqlCommandText, FileName, CategoryID, oldFileName)
     End Function
 
     Public Function InsertLinkData(ByVal FileName As String, ByVal compID As Integer) As Boolean
@@ -470,11 +470,14 @@ Public Class GeometryData
     ''' these calls (InsertGeometry, UpdateGeometry, ChangeRootFolder) commit step by step, so a
     ''' later failure leaves earlier steps in place.
     ''' </summary>
-    Private Function TransactedCommandExicuteNonQuery(ByVal sqlCommandText As String) As Boolean
+    Private Function TransactedCommandExicuteNonQuery(ByVal sqlCommandText As String, ByVal ParamArray Values() As Object) As Boolean
         Dim oTrans As OleDbTransaction = Nothing
         Try
             oTrans = oConn.BeginTransaction
             Dim oCmd As New OleDbCommand(sqlCommandText, oConn) With {.Transaction = oTrans}
+            For Each Value As Object In Values
+                oCmd.Parameters.Add(New OleDbParameter("?", Value))
+            Next
             oCmd.ExecuteNonQuery()
             oTrans.Commit()
             TransactedCommandExicuteNonQuery = True
@@ -494,8 +497,8 @@ Public Class GeometryData
     Private Function isSubFolderExistsByID(ByVal SUbfolderPath As String, ByVal RootFolderID As Integer) As Boolean
         Dim sqlCommandText As String
         Dim intResult As Integer
-        sqlCommandText = "Select Count(*) From SubFolders Where FolderName = " & AddQuotes(SUbfolderPath) & " and FolderID = " & CStr(RootFolderID)
-        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select Count(*) From SubFolders Where FolderName = ? and FolderID = " & CStr(RootFolderID)
+        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, SUbfolderPath)
         If intResult = 0 Then
             Return False
         Else
@@ -525,8 +528,8 @@ Public Class GeometryData
                 DeleteSubFolder(oldSubfolderID)
             Else
                 Dim sqlCommandText As String
-                sqlCommandText = "Update SubFolders set FolderID=" & newRootFolderId & " Where FolderID=" & oldRootFolderId & " And FolderName=" & AddQuotes(SubFolderPath)
-                TransactedCommandExicuteNonQuery(sqlCommandText)
+                sqlCommandText = "Update SubFolders set FolderID=" & newRootFolderId & " Where FolderID=" & oldRootFolderId & " And FolderName=?"
+                TransactedCommandExicuteNonQuery(sqlCommandText, SubFolderPath)
             End If
         Next
 
@@ -535,14 +538,14 @@ Public Class GeometryData
     End Function
     Public Function GetGeometryId(ByVal fileName As String) As Integer
         Dim sqlCommandText As String
-        sqlCommandText = "Select ID FROM CADFiles WHERE FileName =" & AddQuotes(fileName)
-        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select ID FROM CADFiles WHERE FileName =?"
+        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, fileName)
     End Function
 
     Public Function GetFolderPathID(ByVal folderpath As String) As Integer
         Dim sqlCommandText As String
-        sqlCommandText = "Select ID From FolderPath Where FolderPath=" & AddQuotes(folderpath)
-        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select ID From FolderPath Where FolderPath=?"
+        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, folderpath)
 
     End Function
     Public Function GetSubFolderPathID(ByVal folderpath As String, ByVal subFolderPath As String) As Integer
@@ -552,22 +555,22 @@ Public Class GeometryData
         RootFolderID = GetFolderPathID(folderpath)
 
 
-        sqlCommandText = "Select SubFolderID From SubFolders Where FolderName=" & AddQuotes(subFolderPath) & " and FolderID=" & CStr(RootFolderID)
-        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select SubFolderID From SubFolders Where FolderName=? and FolderID=" & CStr(RootFolderID)
+        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, subFolderPath)
 
     End Function
     Public Function GetCategoryID(ByVal Category As String) As Integer
         Dim sqlCommandText As String
-        sqlCommandText = "Select CategoryID From Category Where CategoryName=" & AddQuotes(Category)
-        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select CategoryID From Category Where CategoryName=?"
+        Return GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, Category)
 
     End Function
 
     Public Function isCategoryExists(ByVal Category As String) As Boolean
         Dim sqlCommandText As String
         Dim intResult As Integer
-        sqlCommandText = "Select Count(*) From Category Where CategoryName = " & AddQuotes(Category)
-        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select Count(*) From Category Where CategoryName = ?"
+        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, Category)
         If intResult = 0 Then
             Return False
         Else
@@ -609,8 +612,8 @@ Public Class GeometryData
 
     Public Function isWebFolder(ByVal folderPath As String) As Boolean
         Dim sqlCommandText As String
-        sqlCommandText = "Select isWebFolder From FolderPath Where FolderPath = " & AddQuotes(folderPath)
-        Return GetBooleanValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select isWebFolder From FolderPath Where FolderPath = ?"
+        Return GetBooleanValueUsingCommandExecuteScalar(sqlCommandText, folderPath)
     End Function
 
     ''' <summary>
@@ -711,8 +714,8 @@ Public Class GeometryData
     Public Function isGeometryExists(ByVal FileName As String) As Boolean
         Dim sqlCommandText As String
         Dim intResult As Integer
-        sqlCommandText = "Select ID From CADFiles Where FileName = " & AddQuotes(FileName)
-        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select ID From CADFiles Where FileName = ?"
+        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, FileName)
         ' Existence is read from a nonzero ID, so a lookup that fails or returns NULL counts as
         ' "does not exist".
         If intResult = 0 Then
@@ -725,8 +728,8 @@ Public Class GeometryData
     Public Function isFolderExists(ByVal folderPath As String) As Boolean
         Dim sqlCommandText As String
         Dim intResult As Integer
-        sqlCommandText = "Select Count(*) From FolderPath Where FolderPath = " & AddQuotes(folderPath)
-        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+        sqlCommandText = "Select Count(*) From FolderPath Where FolderPath = ?"
+        intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, folderPath)
         If intResult = 0 Then
             Return False
         Else
@@ -744,8 +747,8 @@ Public Class GeometryData
             Return False
         Else
             RootFolderID = GetFolderPathID(folderPath)
-            sqlCommandText = "Select Count(*) From SubFolders Where FolderName = " & AddQuotes(SubfolderPath) & " and FolderID = " & CStr(RootFolderID)
-            intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText)
+            sqlCommandText = "Select Count(*) From SubFolders Where FolderName = ? and FolderID = " & CStr(RootFolderID)
+            intResult = GetIntegerValueUsingCommandExecuteScalar(sqlCommandText, SubfolderPath)
             If intResult = 0 Then
                 Return False
             Else
@@ -770,9 +773,9 @@ Public Class GeometryData
     ''' yields the Integer default 0. A failed query also arrives as Nothing. Callers treat 0 as
     ''' "not found", so an ID lookup cannot tell a missing row from a query error.
     ''' </summary>
-    Private Function GetIntegerValueUsingCommandExecuteScalar(ByVal sqlCommandText As String) As Integer
+    Private Function GetIntegerValueUsingCommandExecuteScalar(ByVal sqlCommandText As String, ByVal ParamArray Values() As Object) As Integer
         Dim objResult As Object
-        objResult = GetValueUsingCommandExecuteScalar(sqlCommandText)
+        objResult = GetValueUsingCommandExecuteScalar(sqlCommandText, Values)
         Try
             GetIntegerValueUsingCommandExecuteScalar = Convert.ToInt32(objResult)
         Catch ex As Exception
@@ -817,20 +820,23 @@ Public Class GeometryData
     ''' <summary>
     ''' No row, DBNull, a failed query, or a value Convert.ToBoolean cannot convert all yield False.
     ''' </summary>
-    Private Function GetBooleanValueUsingCommandExecuteScalar(ByVal sqlCommandText As String) As Boolean
+    Private Function GetBooleanValueUsingCommandExecuteScalar(ByVal sqlCommandText As String, ByVal ParamArray Values() As Object) As Boolean
         Dim objResult As Object
-        objResult = GetValueUsingCommandExecuteScalar(sqlCommandText)
+        objResult = GetValueUsingCommandExecuteScalar(sqlCommandText, Values)
         Try
             GetBooleanValueUsingCommandExecuteScalar = Convert.ToBoolean(objResult)
         Catch ex As Exception
             Return False
         End Try
     End Function
-    'Get Value Using Command 
-    Private Function GetValueUsingCommandExecuteScalar(ByVal sqlCommandText As String) As Object
+    'Get Value Using Command; Values fill the command's ? markers in order
+    Private Function GetValueUsingCommandExecuteScalar(ByVal sqlCommandText As String, ByVal ParamArray Values() As Object) As Object
         Dim oCmd As OleDbCommand
         Try
             oCmd = New OleDbCommand(sqlCommandText, oConn)
+            For Each Value As Object In Values
+                oCmd.Parameters.Add(New OleDbParameter("?", Value))
+            Next
             GetValueUsingCommandExecuteScalar = oCmd.ExecuteScalar()
         Catch ex As Exception
             GetValueUsingCommandExecuteScalar = Nothing

@@ -46,4 +46,16 @@ Public Class GeometryDataTest
         Assert.Equal(1L, Count("Select Count(*) From SubFolders Where FolderName = 'B'"))
     End Sub
 
+    <Fact>
+    Public Sub KeepsNamesWithQuotes()
+        Using oData As New AG.GeometryData()
+            Assert.True(oData.InsertCategory("Men's"))
+            Assert.True(oData.isCategoryExists("Men's"))
+            Assert.True(oData.InsertGeometry("O'Ring.ipt", "Men's", "C:\Bob's", "Rings", False))
+            Assert.True(oData.isGeometryExists("O'Ring.ipt"))
+            Assert.Equal("C:\Bob's", oData.GetRootPath("O'Ring.ipt"))
+            Assert.True(oData.isCategoryInUse("Men's"))
+        End Using
+    End Sub
+
 End Class
