@@ -430,13 +430,13 @@ Public Class GeometryData
         Dim intFileID As Integer
         Dim sqlCommandText As String
         intFileID = GetGeometryId(FileName)
-        ' A pair that already exists for this component and file goes to UpdateLinkData instead of
-        ' a second insert, so this method does not add the same pair twice.
+        ' A pair that already exists for this component and file is kept as it is, so this method
+        ' does not add the same pair twice nor touch the component's other links.
         If isComponentLinkedToCADFile(compID, intFileID) = False Then
             sqlCommandText = "Insert into ComponentCADFile (FileID,CompID) Values(" & intFileID & "," & compID & ")"
             InsertLinkData = TransactedCommandExicuteNonQuery(sqlCommandText)
         Else
-            InsertLinkData = UpdateLinkData(FileName, compID)
+            InsertLinkData = True
         End If
     End Function
     ''' <summary>

@@ -58,4 +58,16 @@ Public Class GeometryDataTest
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LinksAComponentToSeveralFiles()
+        Using oData As New AG.GeometryData()
+            oData.InsertGeometry("A.ipt", "Pumps", "C:\Lib", "A", False)
+            oData.InsertGeometry("B.ipt", "Pumps", "C:\Lib", "A", False)
+            For Each sFile As String In {"A.ipt", "B.ipt", "A.ipt"}
+                Assert.True(oData.InsertLinkData(sFile, 7))
+            Next
+        End Using
+        Assert.Equal("A.ipt,B.ipt", Scalar("Select group_concat(FileName) From (Select FileName From CADFiles c, ComponentCADFile l Where c.ID = l.FileID And CompID = 7 Order By FileName)"))
+    End Sub
+
 End Class
