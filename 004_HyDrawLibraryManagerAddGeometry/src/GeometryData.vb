@@ -649,7 +649,8 @@ Public Class GeometryData
     Public Function GetFolderPathByFolderID(ByRef PathID As Integer, ByRef FolderPath As String) As Boolean
         Dim sqlCommandText As String
         sqlCommandText = "Select FolderPath From FolderPath Where ID=" & PathID
-        GetFolderPathByFolderID = GetBooleanValueUsingCommandExecuteScalar(sqlCommandText)
+        FolderPath = GetStringValueUsingCommandExecuteScalar(sqlCommandText)
+        GetFolderPathByFolderID = FolderPath <> String.Empty
     End Function
     Public Function DeleteFolder(ByVal ID As Integer) As Boolean
         Dim sqlCommandText As String

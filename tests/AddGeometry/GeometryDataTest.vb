@@ -28,6 +28,9 @@ Public Class GeometryDataTest
             Assert.Equal("D:\Lib", Scalar("Select FolderPath From FolderPath"))
             Assert.Equal("Valves", Scalar("Select FolderName From SubFolders"))
             Assert.Equal(1L, Count("Select Count(*) From FolderPath"))
+            Dim sRoot As String = Nothing
+            Assert.True(oData.GetFolderPathByFolderID(oData.GetFolderPathID("D:\Lib"), sRoot))
+            Assert.Equal("D:\Lib", sRoot)
             Assert.False(oData.isCategoryInUse("Pumps"))
         End Using
     End Sub
