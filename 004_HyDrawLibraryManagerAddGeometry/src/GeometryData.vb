@@ -856,9 +856,9 @@ Public Class GeometryData
     Public Function isFolderAttached(ByVal FolderID As Integer) As Boolean
         Dim sqlCommanText As String
         sqlCommanText = " Select subFolderID from CADFiles where subFolderID =" & FolderID
+        Dim oRdr As OleDbDataReader = Nothing
         Try
             Dim oCmd As New OleDbCommand(sqlCommanText, oConn)
-            Dim oRdr As OleDbDataReader
             oRdr = oCmd.ExecuteReader()
             If oRdr.HasRows = False Then
                 Return False
@@ -868,7 +868,7 @@ Public Class GeometryData
         Catch ex As Exception
             Return False
         Finally
-
+            If oRdr IsNot Nothing Then oRdr.Close()
         End Try
     End Function
 
