@@ -64,12 +64,14 @@ Friend Module AddGeometryUI
         Return oForm
     End Function
 
-    ''' <summary>Runs Act on the next open form of that name or type (a modal dialog) once it shows.</summary>
+    ''' <summary>Runs Act on the next open form of that name or type (a modal dialog) once it shows and
+    ''' has loaded (Mono shows a form before its Load, which may run this timer through DoEvents).</summary>
     Sub WhenShown(ByVal Name As String, ByVal Act As Action(Of Form))
         Dim oTimer As New Timer With {.Interval = 50}
+        Dim IsLoaded As Reflection.PropertyInfo = GetType(Form).GetProperty("IsLoaded", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
         AddHandler oTimer.Tick, Sub()
                                     For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                        If oForm.Visible AndAlso (oForm.Name = Name OrElse oForm.GetType().Name = Name) Then
+                                        If oForm.Visible AndAlso IsLoaded.GetValue(oForm) AndAlso (oForm.Name = Name OrElse oForm.GetType().Name = Name) Then
                                             oTimer.Stop()
                                             oDialogs.Add(oForm)
                                             Try
