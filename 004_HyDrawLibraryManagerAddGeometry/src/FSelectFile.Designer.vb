@@ -60,7 +60,6 @@ Partial Class FSelectFile
         Me.butOK.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.butOK.BackColor = System.Drawing.SystemColors.Control
         Me.butOK.Cursor = System.Windows.Forms.Cursors.Default
-        Me.butOK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.butOK.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.butOK.ForeColor = System.Drawing.SystemColors.ControlText
         Me.butOK.Location = New System.Drawing.Point(385, 321)

@@ -147,6 +147,8 @@ Friend Class FSelectFile
                 ostrFileName = FileInfo.FullName.Replace(FolderInfo.FullName + Path.DirectorySeparatorChar, String.Empty).Replace(Path.DirectorySeparatorChar, "\"c)
             Next
         End If
+        ' Set here, not on the button: under Mono setting it closes a modal dialog at once.
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 
