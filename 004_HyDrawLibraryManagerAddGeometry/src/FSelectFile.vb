@@ -172,7 +172,7 @@ Friend Class FSelectFile
 
         End Try
     End Sub
-    Private Sub trvSubFolder_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles trvSubFolder.NodeMouseClick
+    Private Sub trvSubFolder_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvSubFolder.AfterSelect
         PopulateFileList(e.Node.Name, cbIncludeSubFolders.Checked)
     End Sub
     Private Sub cbIncludeSubFolders_CheckedChanged(sender As Object, e As EventArgs) Handles cbIncludeSubFolders.CheckedChanged

@@ -98,24 +98,45 @@ Public Class ManageCADFilesTest
         End Using
     End Sub
 
+    ''' <summary>Opens the Select CAD File dialog on the row of this file and runs Act in it.</summary>
+    Private Sub BrowseFile(ByVal oForm As Form, ByVal FileName As String, ByVal Act As Action(Of Form))
+        SelectFile(oForm, FileName)
+        WhenShown("FSelectFile", Act)
+        F(oForm, "butBrowseSubFolder").PerformClick()
+        CheckDialogs()
+    End Sub
+
     <Fact>
     Public Sub ChoosesFileUnderRootFolderAsNewPath()
         Using oForm = Shown(New AG.fManageCADFiles)
-            SelectFile(oForm, "Pump1.ipt")
-            WhenShown("FSelectFile", Sub(oSelect)
-                                         Dim oTree As TreeView = F(oSelect, "trvSubFolder")
-                                         Assert.Equal(Path.Combine(RootOf(), "Pumps"), oTree.SelectedNode.Name)
-                                         Assert.Equal("Pump1.ipt", F(oSelect, "lsbDocuments").Text)
-                                         F(oSelect, "cbIncludeSubFolders").Checked = True
-                                         F(oSelect, "lsbDocuments").SelectedItem = "Pump2.ipt"
-                                         F(oSelect, "butOK").PerformClick()
-                                     End Sub)
-            F(oForm, "butBrowseSubFolder").PerformClick()
-            CheckDialogs()
+            BrowseFile(oForm, "Pump1.ipt", Sub(oSelect)
+                                               Dim oTree As TreeView = F(oSelect, "trvSubFolder")
+                                               Assert.Equal(Path.Combine(RootOf(), "Pumps"), oTree.SelectedNode.Name)
+                                               Assert.Equal("Pump1.ipt", F(oSelect, "lsbDocuments").Text)
+                                               F(oSelect, "cbIncludeSubFolders").Checked = True
+                                               F(oSelect, "lsbDocuments").SelectedItem = "Pump2.ipt"
+                                               F(oSelect, "butOK").PerformClick()
+                                           End Sub)
             F(oForm, "tbsSaveDoc").PerformClick()
         End Using
         Assert.Equal("Pumps\Small", Scalar("Select FolderName From CADFiles c, SubFolders s Where c.SubFolderID = s.SubFolderID And FileName = 'Pump2.ipt'"))
         Assert.Equal(0L, Count("Select Count(*) From CADFiles Where FileName = 'Pump1.ipt'"))
+    End Sub
+
+    <Fact>
+    Public Sub ChoosesFileOfTheSelectedFolderOnly()
+        Using oForm = Shown(New AG.fManageCADFiles)
+            BrowseFile(oForm, "Pump1.ipt", Sub(oSelect)
+                                               Dim oTree As TreeView = F(oSelect, "trvSubFolder")
+                                               ' the list follows a folder selected with the keys
+                                               oTree.SelectedNode = oTree.Nodes(Path.Combine(RootOf(), "Valves"))
+                                               Assert.Contains("Valve.dwg", CType(F(oSelect, "lsbDocuments"), ListBox).Items.Cast(Of String))
+                                               oTree.SelectedNode = oTree.Nodes(Path.Combine(RootOf(), "Pumps"))
+                                               F(oSelect, "lsbDocuments").SelectedItem = "Pump1.ipt"
+                                               F(oSelect, "butOK").PerformClick()
+                                           End Sub)
+            Assert.Equal("\Pumps\Pump1.ipt", F(oForm, "txtRelativeFilepath").Text)
+        End Using
     End Sub
 
     <Fact>
