@@ -141,10 +141,12 @@ Friend Class FSelectFile
             End If
             Dim FileInfo As FileInfo
             ' The search spans all subfolders, so the file is found even when listed via "List
-            ' files in subfolders". If several share the name, the last one found wins.
+            ' files in subfolders". If several share the name, the first one found wins: the
+            ' folder's own files come before those of its subfolders.
             For Each FileInfo In FolderInfo.GetFiles(strFileName, System.IO.SearchOption.AllDirectories)
                 ' E.g. folder "C:\Lib\Pipes" and file "C:\Lib\Pipes\Old\a.dwg" give "Old\a.dwg".
                 ostrFileName = FileInfo.FullName.Replace(FolderInfo.FullName + Path.DirectorySeparatorChar, String.Empty).Replace(Path.DirectorySeparatorChar, "\"c)
+                Exit For
             Next
         End If
         ' Set here, not on the button: under Mono setting it closes a modal dialog at once.

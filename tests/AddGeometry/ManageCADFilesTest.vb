@@ -125,6 +125,7 @@ Public Class ManageCADFilesTest
 
     <Fact>
     Public Sub ChoosesFileOfTheSelectedFolderOnly()
+        File.WriteAllText(Path.Combine(RootOf(), "Pumps", "Small", "Pump1.ipt"), "CAD")
         Using oForm = Shown(New AG.fManageCADFiles)
             BrowseFile(oForm, "Pump1.ipt", Sub(oSelect)
                                                Dim oTree As TreeView = F(oSelect, "trvSubFolder")
@@ -135,6 +136,7 @@ Public Class ManageCADFilesTest
                                                F(oSelect, "lsbDocuments").SelectedItem = "Pump1.ipt"
                                                F(oSelect, "butOK").PerformClick()
                                            End Sub)
+            ' the file of the folder itself, not its namesake in a subfolder
             Assert.Equal("\Pumps\Pump1.ipt", F(oForm, "txtRelativeFilepath").Text)
         End Using
     End Sub
