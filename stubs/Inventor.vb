@@ -7,6 +7,9 @@ Namespace Inventor
         Public Function Open(ByVal FullDocumentName As String) As Object
             Throw New Runtime.InteropServices.COMException("Autodesk Inventor Apprentice is not installed.")
         End Function
+
+        Public Sub Close()
+        End Sub
     End Class
 
     Public Interface IPictureDisp

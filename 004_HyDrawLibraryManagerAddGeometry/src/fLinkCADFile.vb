@@ -201,9 +201,12 @@ Public Class fLinkCADFile
     End Sub
 
     Private Sub ShowPreviewWinAPI_IPT(strFileName As String, ByRef oPictureBox As PictureBox)
+        Dim oInventorApp As ApprenticeServerComponent = Nothing
+        Dim oDocument As Object = Nothing
         Try
-            Dim oInventorApp As ApprenticeServerComponent = Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid("C343ED84-A129-11D3-B799-0060B0F159EF")))
-            Dim disp As IPictureDisp = oInventorApp.Open(strFileName).PropertySets.Item("Inventor Summary Information").Item("Thumbnail").Value
+            oInventorApp = Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid("C343ED84-A129-11D3-B799-0060B0F159EF")))
+            oDocument = oInventorApp.Open(strFileName)
+            Dim disp As IPictureDisp = oDocument.PropertySets.Item("Inventor Summary Information").Item("Thumbnail").Value
             Dim image As System.Drawing.Image
             image = Microsoft.VisualBasic.Compatibility.VB6.Support.IPictureDispToImage(disp)
             ' The thumbnail is scaled to the picture box size before being shown.
@@ -213,6 +216,10 @@ Public Class fLinkCADFile
 
         Catch ex As Exception
             ShowPreviewWinAPI(strFileName, Image1)
+        Finally
+            ' The document and the preview server are closed, so no file stays open per row.
+            If oDocument IsNot Nothing Then oDocument.Close()
+            If oInventorApp IsNot Nothing Then oInventorApp.Close()
         End Try
 
     End Sub
