@@ -465,15 +465,17 @@ Public Partial Class fManageCADFiles
     End Sub
 
     Private Sub ShowPreviewWinAPI_IPT(strFileName As String, ByRef oPictureBox As PictureBox)
-
+        Dim inventorApp As Inventor.ApprenticeServerComponent = Nothing
+        Dim oDocument As Object = Nothing
         Try
 
             ' Reads the thumbnail stored in the document's "Inventor Summary Information" property
             ' set and scales it to the picture box size. Any failure falls back to the shell
             ' thumbnail, which is always drawn into Image1.
-            Dim inventorApp As New Inventor.ApprenticeServerComponent
+            inventorApp = New Inventor.ApprenticeServerComponent
             Dim ipic As Inventor.IPictureDisp
-            ipic = inventorApp.Open(strFileName).PropertySets.Item("Inventor Summary Information").Item("Thumbnail").Value
+            oDocument = inventorApp.Open(strFileName)
+            ipic = oDocument.PropertySets.Item("Inventor Summary Information").Item("Thumbnail").Value
             Dim imgA As Image = Microsoft.VisualBasic.Compatibility.VB6.Support.IPictureDispToImage(ipic)
 
             oPictureBox.BackgroundImage = CType(imgA.GetThumbnailImage(oPictureBox.Width, oPictureBox.Height, Nothing, Nothing), Bitmap)
@@ -482,6 +484,9 @@ Public Partial Class fManageCADFiles
 
         Catch ex As Exception 'Something wrong
             ShowPreviewWinAPI(strFileName, oPictureBox:=Me.Image1)
+        Finally
+            If oDocument IsNot Nothing Then oDocument.Close()
+            If inventorApp IsNot Nothing Then inventorApp.Close()
         End Try
 
     End Sub
