@@ -485,7 +485,7 @@ Public Class GeometryData
             oTrans.Rollback()
             TransactedCommandExicuteNonQuery = False
         Finally
-            oTrans.Dispose()
+            If oTrans IsNot Nothing Then oTrans.Dispose()
         End Try
     End Function
     Public Function UpdateGeometry(ByVal oldFSubolderID As Integer, ByVal newSubFolderID As Integer) As Boolean
@@ -592,7 +592,7 @@ Public Class GeometryData
             ' Upper-casing with a fixed en-US culture keeps the scheme check independent of the
             ' current culture's casing rules.
             If parts(0).ToUpper(culture) <> "http".ToUpper(culture) And parts(0).ToUpper(culture) <> "https".ToUpper(culture) Then
-                path = path.Replace(parts(0), "http://")
+                path = "http" & path.Substring(parts(0).Length)
 
             End If
         Else
