@@ -158,7 +158,7 @@ Public Class AddGeometryForm
             Dim TullyPathAndQuery() = uri.PathAndQuery.Split(New Char() {"/"c})
             FileName = TullyPathAndQuery(TullyPathAndQuery.Length - 1)
 
-            SubFolder = uri.PathAndQuery.Replace(FileName, String.Empty)
+            SubFolder = uri.PathAndQuery.Remove(uri.PathAndQuery.Length - FileName.Length)
         Catch ex As Exception
         End Try
     End Sub
@@ -284,6 +284,8 @@ Public Class AddGeometryForm
                 End If
             End If
 
+            ' Any click (a right-click too) selects the node whose files are listed.
+            e.Node.TreeView.SelectedNode = e.Node
             ListView1.Items.Clear()
             PopulateFileList(e.Node.Name, cbIncludeSubFolders.Checked)
         End If
@@ -534,6 +536,7 @@ Public Class AddGeometryForm
             bounds.X = bounds.X + 35
             Dim newBrush As SolidBrush = New SolidBrush(Color.LightSkyBlue)
             e.Graphics.FillRectangle(newBrush, bounds)
+            newBrush.Dispose()
             bounds.X = bounds.X - 35
         End If
 
@@ -556,7 +559,9 @@ Public Class AddGeometryForm
                 Dim ExpandImage As Graphics = Graphics.FromImage(NodeImage)
                 ExpandImage.GetHdc()
                 ExpandImage.ReleaseHdc()
+                ExpandImage.Dispose()
                 e.Graphics.DrawImage(NodeImage, TreePoint)
+                NodeImage.Dispose()
 
                 'Draw the folder image
                 Dim OnePoint As Point = New Point(bounds.Location.X + 17, bounds.Location.Y + 2)
@@ -571,7 +576,9 @@ Public Class AddGeometryForm
                 Dim FolderImage As Graphics = Graphics.FromImage(ImageFolder)
                 FolderImage.GetHdc()
                 FolderImage.ReleaseHdc()
+                FolderImage.Dispose()
                 e.Graphics.DrawImage(ImageFolder, OnePoint)
+                ImageFolder.Dispose()
 
                 'draw the Text
                 Dim nodeCount As String = ""
@@ -616,6 +623,7 @@ Public Class AddGeometryForm
             End If
 
             e.Graphics.DrawImage(ImageFolder, OnePoint)
+            ImageFolder.Dispose()
 
             'draw the Text
             Dim nodeCount As String = ""
