@@ -492,10 +492,10 @@ Public Partial Class fManageCADFiles
     End Sub
 
     Private Sub ShowPreviewWinAPI(strFileName As String, ByRef oPictureBox As PictureBox)
-
+        Dim Reg As Microsoft.WindowsAPICodePack.Shell.ShellFile = Nothing
         Try
 
-            Dim Reg As Microsoft.WindowsAPICodePack.Shell.ShellFile = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
+            Reg = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
             Dim oB As System.Drawing.Bitmap = (Reg.Thumbnail.ExtraLargeBitmap)
             ' The pixel at (2, 2) is taken as the background colour and made transparent. Errors
             ' are swallowed, leaving the picture empty with the no-preview label hidden.
@@ -504,9 +504,10 @@ Public Partial Class fManageCADFiles
             oPictureBox.BackgroundImageLayout = ImageLayout.Zoom
             oPictureBox.Refresh()
             oB = Nothing
-            Reg.Dispose()
 
         Catch ex As Exception
+        Finally
+            If Reg IsNot Nothing Then Reg.Dispose()
         End Try
 
     End Sub
@@ -651,7 +652,7 @@ Public Partial Class fManageCADFiles
             newFileName = arrayRString(arrayRString.Length - 1)
 
             'newDirectory
-            newDirectory = Me.txtRelativeFilepath.Text.Trim.Replace(newFileName, String.Empty)
+            newDirectory = Me.txtRelativeFilepath.Text.Trim.Remove(Me.txtRelativeFilepath.Text.Trim.Length - newFileName.Length)
             If newDirectory.StartsWith("\") Then newDirectory = newDirectory.Remove(0, 1)
             If newDirectory.EndsWith("\") Then newDirectory = newDirectory.Remove(newDirectory.Length - 1, 1)
 
@@ -663,7 +664,7 @@ Public Partial Class fManageCADFiles
             newFileName = arrayRString(arrayRString.Length - 1)
 
             'newDirectory
-            newDirectory = Me.txtRelativeFilepath.Text.Trim.Replace(newFileName, String.Empty)
+            newDirectory = Me.txtRelativeFilepath.Text.Trim.Remove(Me.txtRelativeFilepath.Text.Trim.Length - newFileName.Length)
 
         End If
 
@@ -728,8 +729,9 @@ Public Partial Class fManageCADFiles
     Private Sub DGVSearchResults_CellContentClick(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGVSearchResults.CellContentClick
 
         ' Only clicks on data rows of the button column open a file; e.RowIndex is -1 for the
-        ' header. The path is joined with "\" and opened through the shell with its associated
-        ' program, and errors are shown to the user.
+        ' header. The path is joined with "\" (a web folder's parts, which hold their "/", as they
+        ' are) and opened through the shell with its associated program, and errors are shown to
+        ' the user.
         If TypeOf sender.Columns(e.ColumnIndex) Is System.Windows.Forms.DataGridViewButtonColumn AndAlso _
             e.RowIndex >= 0 Then
 
@@ -739,6 +741,7 @@ Public Partial Class fManageCADFiles
             Dim fileName As String = DGVSearchResults.Rows(e.RowIndex).Cells(fileColumn.Index).Value
             Dim folderName As String = DGVSearchResults.Rows(e.RowIndex).Cells(folderColumn.Index).Value
             Dim filePath As String = DGVSearchResults.Rows(e.RowIndex).Cells(rootColumn.Index).Value & "\" & folderName & "\" & fileName
+            If dataGeometry.isWebFolder(DGVSearchResults.Rows(e.RowIndex).Cells(rootColumn.Index).Value) Then filePath = DGVSearchResults.Rows(e.RowIndex).Cells(rootColumn.Index).Value & folderName & fileName
             If filePath <> String.Empty Then
                 Try
                     HyDrawSystem.LinkedDocEditor.OpenFile(filePath)
