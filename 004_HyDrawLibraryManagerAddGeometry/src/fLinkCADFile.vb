@@ -227,8 +227,9 @@ Public Class fLinkCADFile
     Private Sub ShowPreviewWinAPI(strFileName As String, ByRef oPictureBox As PictureBox)
 
         Dim oImage As Bitmap
+        Dim ShellFile1 As ShellFile = Nothing
         Try
-            Dim ShellFile1 As ShellFile = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
+            ShellFile1 = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
             oImage = ShellFile1.Thumbnail.ExtraLargeBitmap
             ' The colour at pixel (2,2) is treated as background and made transparent.
             oImage.MakeTransparent(oImage.GetPixel(2, 2))
@@ -236,9 +237,10 @@ Public Class fLinkCADFile
             oPictureBox.BackgroundImageLayout = ImageLayout.Zoom
             oPictureBox.Refresh()
             oImage = Nothing
-            ShellFile1.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If ShellFile1 IsNot Nothing Then ShellFile1.Dispose()
         End Try
 
     End Sub
@@ -274,6 +276,7 @@ Public Class fLinkCADFile
         AddGeometryForm.SetResourceManager(resManager)
         Dim oAddGeometry As New AddGeometryForm
         oAddGeometry.ShowDialog()
+        oAddGeometry.Dispose()
         ' The data source is rebuilt so models and categories added in the dialog appear.
         ' Categories are refreshed before the grid so the filter matches the new list.
         dataGeometry.Dispose()
