@@ -101,7 +101,9 @@ Friend Class fEditCategory
     Private Sub ButModifyCategory_Click(sender As Object, e As EventArgs) Handles ButModifyCategory.Click
         ' The ID is looked up by the old name still selected in the list.
         Dim CategoryID As Integer = dataGeometry.GetCategoryID(lsCategories.Text)
-        If dataGeometry.UpdateCategory(CategoryID, TxtCategoryName.Text) = True Then
+        If TxtCategoryName.Text.Trim = String.Empty Then
+            MsgBox(resManager.GetString("EnterCategoryName"), MsgBoxStyle.OkOnly, Me.Text)
+        ElseIf dataGeometry.UpdateCategory(CategoryID, TxtCategoryName.Text) = True Then
             lsCategories.Items.Add(TxtCategoryName.Text)
             lsCategories.Items.Remove(lsCategories.Text)
             butOK.Text = resManager.GetString("Close")
