@@ -87,14 +87,16 @@ Module MAddGeometry
         Dim RegKey64Bit As String = "SOFTWARE\WOW6432Node\Microsoft\Office\14.0\Access"
 
         Dim Is32bit As Boolean = False
+        Dim oKey As Microsoft.Win32.RegistryKey = Nothing
         Try
             ' This key exists only in the 32-bit registry view on 64-bit Windows. A missing key
             ' leaves the result False.
-            If My.Computer.Registry.LocalMachine.OpenSubKey(RegKey64Bit) IsNot Nothing Then
+            oKey = My.Computer.Registry.LocalMachine.OpenSubKey(RegKey64Bit)
+            If oKey IsNot Nothing Then
                 Is32bit = True 'Location has 64 bit mapping
             End If
         Finally
-            My.Computer.Registry.CurrentUser.Close()
+            If oKey IsNot Nothing Then oKey.Close()
         End Try
         Return Is32bit
 
