@@ -126,8 +126,8 @@ Friend Class FSelectFile
     End Sub
 
     Private Sub butOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butOK.Click
-        ' Empty when no list item is selected.
-        strFileName = lsbDocuments.Text
+        ' Empty when no list item is selected (the list's Text keeps the name it was last given).
+        strFileName = If(lsbDocuments.SelectedIndex = -1, String.Empty, lsbDocuments.Text)
         If strFileName = String.Empty Then
             MsgBox(resManager.GetString("SelectFile"), MsgBoxStyle.OkOnly, Me.Text)
             Exit Sub

@@ -132,6 +132,10 @@ Public Class ManageCADFilesTest
                                                ' the list follows a folder selected with the keys
                                                oTree.SelectedNode = oTree.Nodes(Path.Combine(RootOf(), "Valves"))
                                                Assert.Contains("Valve.dwg", CType(F(oSelect, "lsbDocuments"), ListBox).Items.Cast(Of String))
+                                               ' OK with no file chosen there: asked for one, the dialog stays open
+                                               Answer("OK")
+                                               F(oSelect, "butOK").PerformClick()
+                                               Assert.Equal(DialogResult.None, oSelect.DialogResult)
                                                oTree.SelectedNode = oTree.Nodes(Path.Combine(RootOf(), "Pumps"))
                                                F(oSelect, "lsbDocuments").SelectedItem = "Pump1.ipt"
                                                F(oSelect, "butOK").PerformClick()
