@@ -291,6 +291,17 @@ Public Class AddGeometryForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' A folder selected otherwise than by a click (with the arrow keys) lists its files too; a
+    ''' click lists them in NodeMouseClick.
+    ''' </summary>
+    Private Sub trvSubFolder_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trvSubFolder.AfterSelect
+        If e.Action <> TreeViewAction.ByMouse Then
+            ListView1.Items.Clear()
+            PopulateFileList(e.Node.Name, cbIncludeSubFolders.Checked)
+        End If
+    End Sub
+
     Private Sub txtFolderPath_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFolderPath.TextChanged
         ' Disabling the form stops user input from being handled by the DoEvents calls during the
         ' recursive scan.

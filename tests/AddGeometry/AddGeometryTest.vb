@@ -73,6 +73,18 @@ Public Class AddGeometryTest
     End Sub
 
     <Fact>
+    Public Sub ListsFilesOfAFolderSelectedWithTheKeys()
+        Dim sPumps As String = Path.Combine(NewCatalogue(), "Lib", "Pumps")
+        Using oForm = Shown(New AG.AddGeometryForm)
+            F(oForm, "txtFolderPath").Text = Path.GetDirectoryName(sPumps)
+            Dim oTree As TreeView = F(oForm, "trvSubFolder")
+            oTree.SelectedNode = oTree.Nodes(sPumps)
+            oTree.SelectedNode = oTree.SelectedNode.Nodes(Path.Combine(sPumps, "Small"))
+            Assert.Equal({"Pump2.ipt"}, CType(F(oForm, "ListView1"), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SortsFileListByNameAndDate()
         Dim sDir As String = NewCatalogue()
         Dim sValves As String = Path.Combine(sDir, "Lib", "Valves")
