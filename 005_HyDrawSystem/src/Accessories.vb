@@ -32,11 +32,12 @@ Public Class Accessories
             Return CType(List(IndexOfNameID(NameID)), Accessory)
         End Get
         Set(ByVal Value As Accessory)
-            RemoveItemHandlers(List(IndexOfNameID(NameID)))
+            Dim index As Integer = IndexOfNameID(NameID)
+            RemoveItemHandlers(List(index))
             AddHandler Value.MdoelDataValueChanged, AddressOf Me.HandleModelDataValueChanged
             AddHandler Value.MdoelDataEditValueInvoked, AddressOf Me.HandleModelDataEditValueInvoked
             AddHandler Value.ItemIDChanged, AddressOf Me.HandleItemIDChanged
-            List(IndexOfNameID(NameID)) = Value
+            List(index) = Value
         End Set
     End Property
 
