@@ -477,7 +477,7 @@ Public Class ERPInterfaceManager
         Me.Close()
     End Sub
 
-    Private Sub BtnNext_Click(sender As Object, e As EventArgs) Handles BtnOK.Click
+    Private Sub BtnOK_Click(sender As Object, e As EventArgs) Handles BtnOK.Click
         Dim resMngr As New ResManager
         If DataGridViewMapProp.Rows.Count > 0 Then
             oPropertiesList = New ERPPropertiesList()
