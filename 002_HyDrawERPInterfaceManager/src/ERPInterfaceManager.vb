@@ -51,7 +51,6 @@ Public Class ERPInterfaceManager
             Dim vCount As Integer
             Dim lRowIndex As Integer
             Dim lColIndex As Integer
-            Dim strCellData As String
 
             ' The sheet is looked up by the name shown in the combo box.
             oSheet = oXLSWorkBook.Worksheets.Item(CmbExcelSheet.Text)
@@ -90,8 +89,7 @@ Public Class ERPInterfaceManager
                     For lColIndex = 1 To lCols Step 1
                         ' Empty cells come back as Nothing. VB string comparison treats Nothing as
                         ' equal to "", so IsEmptyRow counts them as empty.
-                        strCellData = oExcelVals(lRowIndex, lColIndex)
-                        SymbolData(lColIndex - 1) = strCellData
+                        SymbolData(lColIndex - 1) = oExcelVals(lRowIndex, lColIndex)
                     Next
                     If Not IsEmptyRow(SymbolData) Then
                         Dim Row As DataRow = oExcelTable.Rows.Add()
@@ -431,8 +429,7 @@ Public Class ERPInterfaceManager
     Private Function GetXMLPath(ByVal ExcelPath As String) As String
         Dim strExcel() As String = ExcelPath.Split("\"c, "/"c)
         Dim strExcelName As String = strExcel(strExcel.Length - 1)
-        Dim strXMLPath As String = ExcelPath.Replace(strExcelName, "UpdateFromExcelConfiguration.xml")
-        Return strXMLPath
+        Return ExcelPath.Replace(strExcelName, "UpdateFromExcelConfiguration.xml")
     End Function
     ''' <summary>
     ''' Change dimentional value according to DPI
