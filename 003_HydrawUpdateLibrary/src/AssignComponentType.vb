@@ -56,7 +56,7 @@ Public Class AssignComponentType
     End Sub
     Public Function AssignComponentTypes(ByRef AssignedCompTypes As Collection, ByVal ApplicationID As Integer, ByVal missingCompTypes As Collection) As Boolean
         Dim mComponentType As String
-        Dim mCompTypeID As String
+        Dim mEquivalentCompType As String
         Dim mComponentData As HyDrawDataManger.ComponentData
 
         ' This must be assigned before ShowDialog because the Load handler reads it.
@@ -66,10 +66,10 @@ Public Class AssignComponentType
             mComponentData = New HyDrawDataManger.ComponentData("", Nothing, 0)
             For i As Integer = 0 To Me.dgvComponentTypes.Rows.Count - 1
                 mComponentType = Me.dgvComponentTypes.Rows(i).Cells(0).Value
-                mCompTypeID = Me.dgvComponentTypes.Rows(i).Cells(1).Value
+                mEquivalentCompType = Me.dgvComponentTypes.Rows(i).Cells(1).Value
                 ' Results are keyed by the missing type name; a name already present in
                 ' AssignedCompTypes makes Add throw.
-                AssignedCompTypes.Add(mComponentData.GetCompTypeIDFromCompType(mCompTypeID, ApplicationID), mComponentType)
+                AssignedCompTypes.Add(mComponentData.GetCompTypeIDFromCompType(mEquivalentCompType, ApplicationID), mComponentType)
             Next
             mComponentData.Dispose()
             Return True
