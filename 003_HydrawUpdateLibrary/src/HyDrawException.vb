@@ -18,28 +18,28 @@ Public Class HyDrawException
         Select Case (Ex.GetType().Name)
             Case "EndpointNotFoundException"
                 WebServiceConnectionErrorMsgBox.SetResourceManager(oresManager)
-                Dim TOEx As New WebServiceConnectionErrorMsgBox(Ex)
-                TOEx.ShowDialog()
+                Dim ErrorMsgBox As New WebServiceConnectionErrorMsgBox(Ex)
+                ErrorMsgBox.ShowDialog()
             Case "ProtocolException"
                 WebServiceConnectionErrorMsgBox.SetResourceManager(oresManager)
-                Dim TOEx As New WebServiceConnectionErrorMsgBox(Ex)
-                TOEx.ShowDialog()
+                Dim ErrorMsgBox As New WebServiceConnectionErrorMsgBox(Ex)
+                ErrorMsgBox.ShowDialog()
             Case "CommunicationException"
                 WebServiceConnectionErrorMsgBox.SetResourceManager(oresManager)
-                Dim TOEx As New WebServiceConnectionErrorMsgBox(Ex)
-                TOEx.ShowDialog()
+                Dim ErrorMsgBox As New WebServiceConnectionErrorMsgBox(Ex)
+                ErrorMsgBox.ShowDialog()
             Case "MessageSecurityException"
                 WebserviceMessageSecurityException.SetResourceManager(oresManager)
-                Dim TOEx As New WebserviceMessageSecurityException
-                TOEx.ShowDialog()
+                Dim ErrorMsgBox As New WebserviceMessageSecurityException
+                ErrorMsgBox.ShowDialog()
                 Return True
             Case "TimeoutException"
                 ' Timeouts show a plain OK message box.
                 MsgBox(oresManager.GetString("UnableToConnectToCydevikServer") + System.Environment.NewLine + " " + oresManager.GetString("ConnectionTimeout"), MsgBoxStyle.OkOnly, msgboxCaption)
             Case Else
                 CydeVik.SetResourceManager(oresManager)
-                Dim NFEx As New CydeVik(Ex)
-                NFEx.ShowDialog()
+                Dim ErrorMsgBox As New CydeVik(Ex)
+                ErrorMsgBox.ShowDialog()
         End Select
         Return False
     End Function
