@@ -30,14 +30,11 @@ Public Class AssignComponentType
     Private Sub BtnAssignCompType_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAssignCompType.Click
 
         Dim CompTypeFrm As HyDrawDataManger.SelectComponentType
-        Dim resultOK As Boolean
 
         Call HyDrawDataManger.SelectComponentType.SetResourceManager(mResManager)
         CompTypeFrm = New HyDrawDataManger.SelectComponentType(oApplicationType, False, False)
 
-        resultOK = (CompTypeFrm.ShowDialog(Me) = Windows.Forms.DialogResult.OK)
-
-        If resultOK Then
+        If CompTypeFrm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             Me.dgvComponentTypes.SelectedRows(0).Cells(1).Value = CompTypeFrm.SelectedItem
         End If
 
