@@ -43,7 +43,7 @@ Public Class AddGeometryForm
             style = style Or TVS_EX_DOUBLEBUFFER
         End If
         If style <> 0 Then
-            SendMessageA(Me.trvSubFolder.Handle, TVM_SETEXTENDEDSTYLE, 4, style)
+            SendMessageA(Me.trvSubFolder.Handle, TVM_SETEXTENDEDSTYLE, TVS_EX_DOUBLEBUFFER, style)
         End If
     End Sub
 
