@@ -139,7 +139,7 @@ Public Class fLinkCADFile
 
         If Not oTable Is Nothing Then
             If oTable.Rows.Count > 0 Then
-                Dim n, rowIndex, i, category As Integer
+                Dim n, rowIndex, i, remainder As Integer
                 For n = 0 To oTable.Rows.Count - 1
                     rowIndex = Me.DGVSearchResults.Rows.Add()
                     For i = 0 To oTable.Columns.Count - 1
@@ -147,8 +147,8 @@ Public Class fLinkCADFile
                     Next i
                     ' The remainder is 1 for odd rows, which get the alternating shade. Rows were
                     ' cleared above and users cannot add rows, so rowIndex equals n here.
-                    Math.DivRem(rowIndex, 2, category)
-                    If category > 0 Then
+                    Math.DivRem(rowIndex, 2, remainder)
+                    If remainder > 0 Then
                         Me.DGVSearchResults.Rows(n).DefaultCellStyle.BackColor = Drawing.Color.WhiteSmoke
                     End If
                 Next n
