@@ -364,7 +364,7 @@ Public Partial Class fManageCADFiles
             ' Every row except the selected one gets a left padding wider than the column (width +
             ' 1000). This pushes its "..." button out of view, so only the selected row shows it.
             ' An iSelect of -1 means no row shows it.
-            Dim btnColumn As DataGridViewButtonCell = row.Cells("Openfile")
+            Dim btnCell As DataGridViewButtonCell = row.Cells("Openfile")
 
             Dim iSelect As Integer = -1  'Value for nothing selected
             If DGVSearchResults.SelectedRows.Count > 0 Then
@@ -391,7 +391,7 @@ Public Partial Class fManageCADFiles
                 ' to push the button off to the side.
                 c.Padding = New Padding(myBtnWidth + 1000, 0, 0, 0)
                 ' Set this cell's style to our new custom style
-                btnColumn.Style = c
+                btnCell.Style = c
 
             Else
                 ' Create a variable to store our cell style (so we can reset it if we want)
@@ -400,8 +400,8 @@ Public Partial Class fManageCADFiles
                 ' No padding, so the button is shown
                 c.Padding = New Padding(0, 0, 0, 0)
                 ' Set this cell's style to our new custom style
-                btnColumn.Style = c
-                btnColumn.ToolTipText = resManager.GetString("Openfile")
+                btnCell.Style = c
+                btnCell.ToolTipText = resManager.GetString("Openfile")
 
             End If
 
@@ -492,11 +492,11 @@ Public Partial Class fManageCADFiles
     End Sub
 
     Private Sub ShowPreviewWinAPI(strFileName As String, ByRef oPictureBox As PictureBox)
-        Dim Reg As Microsoft.WindowsAPICodePack.Shell.ShellFile = Nothing
+        Dim oShellFile As Microsoft.WindowsAPICodePack.Shell.ShellFile = Nothing
         Try
 
-            Reg = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
-            Dim oB As System.Drawing.Bitmap = (Reg.Thumbnail.ExtraLargeBitmap)
+            oShellFile = Microsoft.WindowsAPICodePack.Shell.ShellFile.FromFilePath(strFileName)
+            Dim oB As System.Drawing.Bitmap = (oShellFile.Thumbnail.ExtraLargeBitmap)
             ' The pixel at (2, 2) is taken as the background colour and made transparent. Errors
             ' are swallowed, leaving the picture empty with the no-preview label hidden.
             oB.MakeTransparent(oB.GetPixel(2, 2))
@@ -507,7 +507,7 @@ Public Partial Class fManageCADFiles
 
         Catch ex As Exception
         Finally
-            If Reg IsNot Nothing Then Reg.Dispose()
+            If oShellFile IsNot Nothing Then oShellFile.Dispose()
         End Try
 
     End Sub
@@ -588,8 +588,8 @@ Public Partial Class fManageCADFiles
 
         fEditCategory.SetResourceManager(resManager)
 
-        Dim oLibrariesForm As New fEditCategory
-        oLibrariesForm.ShowDialog(Me)
+        Dim oCategoryForm As New fEditCategory
+        oCategoryForm.ShowDialog(Me)
 
         dataGeometry = Nothing
         dataGeometry = New GeometryData()
