@@ -243,11 +243,9 @@ Public Class GeometryData
     Public Function GetCategories() As DataTable
 
         Dim strSQL As String
-        Dim dt As DataTable
         ' Distinct and sorted, so a category name stored more than once appears once.
         strSQL = "SELECT distinct CategoryName from Category order by CategoryName"
-        dt = FillUsingAdapterAndReturnDataTable(strSQL, "Category")
-        Return dt
+        Return FillUsingAdapterAndReturnDataTable(strSQL, "Category")
 
     End Function
     'Get a data table given the sql select command
