@@ -599,7 +599,7 @@ Public Class AddGeometryForm
                     LeFont = trvSubFolder.Font
                 End If
 
-                Dim LeTrush As Brush = SystemBrushes.WindowText
+                Dim LeBrush As Brush = SystemBrushes.WindowText
 
                 If e.Node.IsSelected Then
                     NodeBackCol = Color.Red
@@ -612,7 +612,7 @@ Public Class AddGeometryForm
                 Dim NewBounds As System.Drawing.Rectangle = bounds
                 NewBounds.Width = NewBounds.Width + 95
 
-                e.Graphics.DrawString(e.Node.Text & nodeCount, LeFont, LeTrush, Rectangle.Inflate(NewBounds, -35, 0))
+                e.Graphics.DrawString(e.Node.Text & nodeCount, LeFont, LeBrush, Rectangle.Inflate(NewBounds, -35, 0))
 
 
 
@@ -642,12 +642,12 @@ Public Class AddGeometryForm
             If LeFont Is Nothing Then
                 LeFont = trvSubFolder.Font
             End If
-            Dim LeTrush As Brush = SystemBrushes.WindowText
+            Dim LeBrush As Brush = SystemBrushes.WindowText
 
             Dim NewBounds As System.Drawing.Rectangle = bounds
             NewBounds.Width = NewBounds.Width + 95
 
-            e.Graphics.DrawString(e.Node.Text & nodeCount, LeFont, LeTrush, Rectangle.Inflate(NewBounds, -35, 0))
+            e.Graphics.DrawString(e.Node.Text & nodeCount, LeFont, LeBrush, Rectangle.Inflate(NewBounds, -35, 0))
         End If
     End Sub
 
