@@ -139,9 +139,9 @@ Public Class Accessories
                 Dim StringTemp2 As String
                 StringTemp2 = CStr(List.Item(j).ItemID.Value)
                 If IsGreaterInPosition(StringTemp, StringTemp2) Then
-                    Dim pipeconnnectTemp As Accessory = List.Item(i)
+                    Dim AccessoryTemp As Accessory = List.Item(i)
                     List.Item(i) = List.Item(j)
-                    List.Item(j) = pipeconnnectTemp
+                    List.Item(j) = AccessoryTemp
                     StringTemp = StringTemp2
                 End If
             Next
@@ -157,9 +157,9 @@ Public Class Accessories
                 Dim StringTemp2 As String
                 StringTemp2 = CStr(List.Item(j).NameID)
                 If IsGreaterInPosition(StringTemp, StringTemp2) Then
-                    Dim pipeconnnectTemp As Accessory = List.Item(i)
+                    Dim AccessoryTemp As Accessory = List.Item(i)
                     List.Item(i) = List.Item(j)
-                    List.Item(j) = pipeconnnectTemp
+                    List.Item(j) = AccessoryTemp
                     StringTemp = StringTemp2
                 End If
             Next
