@@ -1119,13 +1119,10 @@ Friend Class PropertySpecDescriptor
 
     Public Overrides ReadOnly Property Description() As String
         Get
-            Dim ps As PropertySpec
-            ps = Prop
-
             Dim builder As New System.Text.StringBuilder
             ' With a Prop.Name of "Pressure", the text is a leading space, the localized "Set"
             ' text, " Pressure ", then the localized tail.
-            builder.Append(" " & oResManager.GetString("Set") & " " & ps.Name & " " & oResManager.GetString("OfTheSelectedItem"))
+            builder.Append(" " & oResManager.GetString("Set") & " " & Prop.Name & " " & oResManager.GetString("OfTheSelectedItem"))
 
             Return builder.ToString
         End Get
@@ -1229,12 +1226,12 @@ Friend Class PropSpecEdiValueFromMasterLstEditor
                 ' The instance is late-bound. It must expose an Item member that takes a string
                 ' key. The key is this descriptor's Name, which PropertySpecDescriptor returns as
                 ' InternalName, not the shown name.
-                Dim LocObjSelectedSymbol As PropertySpec = context.Instance.Item(context.PropertyDescriptor.Name)
-                If Not LocObjSelectedSymbol Is Nothing Then
+                Dim LocObjSelectedProperty As PropertySpec = context.Instance.Item(context.PropertyDescriptor.Name)
+                If Not LocObjSelectedProperty Is Nothing Then
                     ' The master-list handler must store its choice in Value before it returns,
                     ' because Value is read right after this call and becomes the edited value.
-                    LocObjSelectedSymbol.InvokeEditValueFromMasterListEvent()
-                    Return LocObjSelectedSymbol.Value ' Set the value of the text editor here! 
+                    LocObjSelectedProperty.InvokeEditValueFromMasterListEvent()
+                    Return LocObjSelectedProperty.Value ' Set the value of the text editor here! 
                 Else
                     Return String.Empty
                 End If
