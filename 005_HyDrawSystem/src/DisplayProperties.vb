@@ -201,7 +201,7 @@ Public NotInheritable Class EnumExtensions
     ''' Gets the localized description of the enumeration value from its description attribute, if it exists; Nothing otherwise
     ''' </summary>
     Public Shared Function GetDescription(ByVal ovalue As DisplayState) As String
-        Dim odispalystate As New ResManager
+        Dim oResManager As New ResManager
         Dim ooType As Type = ovalue.[GetType]()
         ' GetName returns Nothing for a value with no named member, for example a combined
         ' or cast number, and the method then returns Nothing.
@@ -221,7 +221,7 @@ Public NotInheritable Class EnumExtensions
                 If oAttr IsNot Nothing Then
                     ' The attribute's text is used as a resource key, not as the shown
                     ' text.
-                    Return odispalystate.GetString(oAttr.Description)
+                    Return oResManager.GetString(oAttr.Description)
                 End If
             End If
         End If
