@@ -35,8 +35,7 @@ Public Class Envelopes
         AddHandler Item.ModelDataValeChanged, AddressOf HandleModelDataValueChanged
         AddHandler Item.AccesryModelDataChanged, AddressOf HandleAccessoriesMdoelDataValueChanged
         AddHandler Item.AccesryItemIDChanged, AddressOf HandleAccessoriesItemIDChanged
-        Dim Key1 As String = Item.Symbol.ItemID.Value
-        List.Insert(GetIndex(Key1), Item)
+        List.Insert(GetIndex(Item.Symbol.ItemID.Value), Item)
     End Sub
 
     ''' <summary>
@@ -45,15 +44,15 @@ Public Class Envelopes
     ''' appended. For keys A, C, E where only A is placed before D, D goes to index 1.
     ''' </summary>
     Private Function GetIndex(ItemID As String) As Integer
-        Dim Li = Count()
-        If Li = 0 Then Return Li
-        For i = 0 To Li - 1
-            Dim key2 As String = List(i).Symbol.ItemID.Value
-            If Not IsGreaterInPosition(ItemID, key2) Then
+        Dim ItemCount = Count()
+        If ItemCount = 0 Then Return ItemCount
+        For i = 0 To ItemCount - 1
+            Dim CompareID As String = List(i).Symbol.ItemID.Value
+            If Not IsGreaterInPosition(ItemID, CompareID) Then
                 Return i
             End If
         Next
-        Return Li
+        Return ItemCount
     End Function
     ''' <summary>
     ''' The setter places value at the given index as is. It does not re-sort. The envelope it
@@ -272,9 +271,7 @@ Public Class Envelopes
             attrs(2) = New System.ComponentModel.TypeConverterAttribute(GetType(EnvelopeConverter))
 
 
-            Dim posnewdpd As New EnvelopeDescriptor(Me.List(i), i, attrs)
-
-            pdc.Add(posnewdpd)
+            pdc.Add(New EnvelopeDescriptor(Me.List(i), i, attrs))
 
 
         Next
