@@ -59,9 +59,9 @@ Public Class Connections
             ' Late binding through Object needs Option Strict Off; each item must expose
             ' Symbol.ShapeID or the lookup fails at run time. Returns the first match only, or
             ' Nothing when no connection matches.
-            For Each item2 As Object In List
-                If item2.Symbol.ShapeID = SymbolNameID Then
-                    Return CType(item2, Connection)
+            For Each oItem As Object In List
+                If oItem.Symbol.ShapeID = SymbolNameID Then
+                    Return CType(oItem, Connection)
                 End If
             Next
             Return Nothing
@@ -69,13 +69,13 @@ Public Class Connections
 
     End Property
     Public Sub RemoveItembyNameID(ByVal SymbolNameID As String)
-        For Each item2 As Object In List
-            If item2.Symbol.ShapeID = SymbolNameID Then
+        For Each oItem As Object In List
+            If oItem.Symbol.ShapeID = SymbolNameID Then
                 ' Leaving the loop right after the removal is required, since the enumerator would
                 ' throw on its next step once the list has changed. Only the first matching
                 ' connection is removed.
-                RemoveItemHandlers(item2)
-                List.Remove(item2)
+                RemoveItemHandlers(oItem)
+                List.Remove(oItem)
                 Exit Sub
             End If
         Next
