@@ -1029,7 +1029,7 @@ Class AccessoryQtyPropertySpecConverter
                 ' Quantity is resolved by late binding on whatever object the grid is editing, so
                 ' any instance with a Quantity member works. An instance without one throws here,
                 ' and the text is then accepted unchecked.
-                ps = CType(context.Instance, Object).Quantity
+                ps = context.Instance.Quantity
 
             Catch ex As Exception
                 Return value
