@@ -53,13 +53,13 @@ Partial Public Class SymbolLibraryUI
                 TreeViewHyDwExplorer.SelectedNode = ChildNode
                 ViewPageDetails(ChildNode.Tag)
             Else
-                Dim strFolderName As String
-                strFolderName = selNode.Tag.ToString
+                Dim strFolderID As String
+                strFolderID = selNode.Tag.ToString
 
                 If Not ChildItem Is Nothing Then
                     Dim p_sourceName As String = oUtility.GetFileName(ChildItem.Tag)
                     p_sourceName = oUtility.GetFileNameWithOutExt(p_sourceName)
-                    oLibData.UpdateSymbolFolder(p_sourceName, strFolderName)
+                    oLibData.UpdateSymbolFolder(p_sourceName, strFolderID)
                     ' The folder shown (DragOver already showed the one under the mouse) is shown
                     ' again with the move.
                     ViewPageDetails(mvarTreeNodeID)
@@ -67,7 +67,7 @@ Partial Public Class SymbolLibraryUI
                     Call Threading.Thread.Sleep(100)
                 ElseIf Not ChildNode Is Nothing Then
                     ' Dropping a folder onto itself does nothing.
-                    If Not strFolderName = ChildNode.Tag Then
+                    If Not strFolderID = ChildNode.Tag Then
                         If MsgBox(oResManager.GetString("AreYouSureYouWantToMoveThe") & " " & ChildNode.Text & " " & oResManager.GetString("Folder"), MsgBoxStyle.OkCancel, DIALOUGEMESSAGE) = MsgBoxResult.Ok Then
 
                             ' A root-level target has no parent to compare with, so the move goes
@@ -75,7 +75,7 @@ Partial Public Class SymbolLibraryUI
                             If selNode.Parent Is Nothing Then
                                 ChildNode.Remove()
                                 selNode.Nodes.Add(ChildNode)
-                                oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
+                                oLibData.ChangeParentFolder(strFolderID, ChildNode.Tag)
                             Else
                                 ' Refuses the move when the target lies inside the dragged folder.
                                 Dim oAncestor As TreeNode = selNode.Parent
@@ -83,7 +83,7 @@ Partial Public Class SymbolLibraryUI
                                 If oAncestor Is Nothing Then
                                     ChildNode.Remove()
                                     selNode.Nodes.Add(ChildNode)
-                                    oLibData.ChangeParentFolder(strFolderName, ChildNode.Tag)
+                                    oLibData.ChangeParentFolder(strFolderID, ChildNode.Tag)
                                 Else
                                     MsgBox(oResManager.GetString("ParentFolderCanNotMoveToItsOwnChildFolder"), MsgBoxStyle.Information, DIALOUGEMESSAGE)
                                     ' On every cancelled path, DragSelectedNode's image is reset
@@ -358,12 +358,12 @@ Partial Public Class SymbolLibraryUI
         NodeSelectedProgramatcally = True
         If Not TreeViewHyDwExplorer.SelectedNode Is Nothing Then
             Dim sDatabasePath As String = GetDataBasePathByLibraryName(mvarCurrentLibraryName)
-            Dim tvwSelectednode As TreeNode = TreeViewHyDwExplorer.SelectedNode.PrevNode
+            Dim tvwPrecedingNode As TreeNode = TreeViewHyDwExplorer.SelectedNode.PrevNode
             ' 1st node 
-            If Not tvwSelectednode Is Nothing Then
+            If Not tvwPrecedingNode Is Nothing Then
                 ' Tag must hold a numeric folder ID; conversion to Integer throws otherwise.
                 Dim M_tvwSelectedNodeFolderID As Integer = TreeViewHyDwExplorer.SelectedNode.Tag
-                Dim m_tvwPrecedingNodeFolderID As Integer = tvwSelectednode.Tag
+                Dim m_tvwPrecedingNodeFolderID As Integer = tvwPrecedingNode.Tag
 
                 Dim m_Library As New LibrariesData(sDatabasePath, String.Empty, Nothing, 0)
                 m_Library.ChangeNodeOrder(M_tvwSelectedNodeFolderID, m_tvwPrecedingNodeFolderID)
@@ -376,10 +376,10 @@ Partial Public Class SymbolLibraryUI
                 ' The preceding sibling keeps its Index after the selected node is removed, so
                 ' inserting at that Index puts the node just before it. For example, A(0), B(1)
                 ' with B selected: remove B, insert at 0, giving B, A.
-                If tvwSelectednode.Parent Is Nothing Then
-                    TreeViewHyDwExplorer.Nodes.Insert(tvwSelectednode.Index, newnode)
+                If tvwPrecedingNode.Parent Is Nothing Then
+                    TreeViewHyDwExplorer.Nodes.Insert(tvwPrecedingNode.Index, newnode)
                 Else
-                    tvwSelectednode.Parent.Nodes.Insert(tvwSelectednode.Index, newnode)
+                    tvwPrecedingNode.Parent.Nodes.Insert(tvwPrecedingNode.Index, newnode)
                 End If
 
                 TreeViewHyDwExplorer.SelectedNode = newnode
@@ -391,14 +391,14 @@ Partial Public Class SymbolLibraryUI
         NodeSelectedProgramatcally = True
         If Not TreeViewHyDwExplorer.SelectedNode Is Nothing Then
             Dim sDatabasePath As String = GetDataBasePathByLibraryName(mvarCurrentLibraryName)
-            Dim tvwSelectednode As TreeNode = TreeViewHyDwExplorer.SelectedNode.NextNode
+            Dim tvwNextNode As TreeNode = TreeViewHyDwExplorer.SelectedNode.NextNode
 
-            If Not tvwSelectednode Is Nothing Then
+            If Not tvwNextNode Is Nothing Then
                 Dim M_tvwSelectedNodeFolderID As Integer = TreeViewHyDwExplorer.SelectedNode.Tag
-                Dim m_tvwPrecedingNodeFolderID As Integer = tvwSelectednode.Tag
+                Dim m_tvwNextNodeFolderID As Integer = tvwNextNode.Tag
 
                 Dim m_Library As New LibrariesData(sDatabasePath, String.Empty, Nothing, 0)
-                m_Library.ChangeNodeOrder(M_tvwSelectedNodeFolderID, m_tvwPrecedingNodeFolderID)
+                m_Library.ChangeNodeOrder(M_tvwSelectedNodeFolderID, m_tvwNextNodeFolderID)
                 m_Library.Dispose()
                 m_Library = Nothing
                 'swap nodes
@@ -408,10 +408,10 @@ Partial Public Class SymbolLibraryUI
                 ' Removing the selected node lowers the next sibling's Index by one, so Index + 1
                 ' places the node just after it. For example, A, B, C with A selected: after
                 ' removal B is at 0, insert at 1, giving B, A, C.
-                If tvwSelectednode.Parent Is Nothing Then
-                    TreeViewHyDwExplorer.Nodes.Insert(tvwSelectednode.Index + 1, newnode)
+                If tvwNextNode.Parent Is Nothing Then
+                    TreeViewHyDwExplorer.Nodes.Insert(tvwNextNode.Index + 1, newnode)
                 Else
-                    tvwSelectednode.Parent.Nodes.Insert(tvwSelectednode.Index + 1, newnode)
+                    tvwNextNode.Parent.Nodes.Insert(tvwNextNode.Index + 1, newnode)
                 End If
 
                 TreeViewHyDwExplorer.SelectedNode = newnode
@@ -459,9 +459,8 @@ Partial Public Class SymbolLibraryUI
                 If Not arrCodeID Is Nothing Then
 
                     Dim c_Component As New HyDrawDataManger.ComponentData("", Nothing, 0)
-                    Dim iModelindx As Integer = arrCodeID.Length - 1
 
-                    For iInd As Integer = 0 To iModelindx
+                    For iInd As Integer = 0 To arrCodeID.Length - 1
                         c_Component.LinkComponentToSymbol(dgvLinkedModels.Tag, arrCodeID(iInd), tmpLibID)
                     Next
                     c_Component.Dispose()
