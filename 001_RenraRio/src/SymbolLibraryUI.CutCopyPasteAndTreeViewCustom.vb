@@ -90,10 +90,10 @@ Partial Public Class SymbolLibraryUI
         ImportSymbol.SetResourceManager(oResManager)
 
         'dbName of parentlibrary 
-        Dim IS1 As New ImportSymbol(mvarParentLibraryName, symbolsList)
-        If IS1.ShowDialog = DialogResult.OK Then
+        Dim oImportSymbol As New ImportSymbol(mvarParentLibraryName, symbolsList)
+        If oImportSymbol.ShowDialog = DialogResult.OK Then
             'user is importing symbol in this code
-            Dim selectedSymbols As Collection = IS1.SelectedSymbols
+            Dim selectedSymbols As Collection = oImportSymbol.SelectedSymbols
             If selectedSymbols.Count > 0 Then
                 Dim databasePath As String = String.Empty
                 Dim databaseName As String = String.Empty
@@ -228,10 +228,10 @@ Partial Public Class SymbolLibraryUI
 
     Private Sub tsbEditSymbolProp_Click(sender As Object, e As EventArgs) Handles tsbEditSymbolProp.Click
 
-        Dim itemIndx As ListViewItem = Nothing
+        Dim oItem As ListViewItem = Nothing
 
         If Me.ListViewHyDwExplorer.SelectedItems.Count > 0 Then
-            itemIndx = Me.ListViewHyDwExplorer.SelectedItems(0)
+            oItem = Me.ListViewHyDwExplorer.SelectedItems(0)
         Else
             Return
         End If
@@ -252,13 +252,13 @@ Partial Public Class SymbolLibraryUI
         End If
         ' The item tag holds the image path; the drawing name is that file name without its
         ' extension.
-        Dim DrawingName As String = oUtility.GetFileName(itemIndx.Tag)
+        Dim DrawingName As String = oUtility.GetFileName(oItem.Tag)
 
         DrawingName = oUtility.GetFileNameWithOutExt(DrawingName)
         'call class to fetch the colection based on the search paramateres and the drawing name
         EditSymbolProperties.SetResourceManager(oResManager)
-        Dim form1 As New EditSymbolProperties(DrawingName, itemDatabasePath, mvarCurrentLibraryID, mvarIsSubSystem)
-        form1.ShowDialog()
+        Dim oEditForm As New EditSymbolProperties(DrawingName, itemDatabasePath, mvarCurrentLibraryID, mvarIsSubSystem)
+        oEditForm.ShowDialog()
 
     End Sub
 
@@ -397,13 +397,13 @@ Partial Public Class SymbolLibraryUI
 
             For i As Integer = 0 To img.Width - 1
                 For j As Integer = 0 To img.Height - 1
-                    Dim alphaR As Byte = img.GetPixel(i, j).R
-                    Dim alpahG As Byte = img.GetPixel(i, j).G
-                    Dim alphaB As Byte = img.GetPixel(i, j).B
+                    Dim red As Byte = img.GetPixel(i, j).R
+                    Dim green As Byte = img.GetPixel(i, j).G
+                    Dim blue As Byte = img.GetPixel(i, j).B
                     ' Only pixels whose three channels are all strictly above 200 are recoloured.
                     ' For example, (201,201,201) and (255,255,255) change, while (200,230,230)
                     ' does not.
-                    If alphaR > 200 And alphaB > 200 And alpahG > 200 Then
+                    If red > 200 And blue > 200 And green > 200 Then
                         img.SetPixel(i, j, clr)
                     End If
                 Next
