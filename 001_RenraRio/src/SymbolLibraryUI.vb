@@ -378,7 +378,7 @@ Partial Public Class SymbolLibraryUI
     Private Sub tsbDeleteFolder_Click(sender As System.Object, e As System.EventArgs) Handles tsbDeleteFolder.Click, tsmDeleteFolder.Click
         oIsDeleted = True
         If TreeViewHyDwExplorer.SelectedNode IsNot Nothing Then
-            If MsgBox(oResManager.GetString("AreYouSureYouWantToDeleteTheFolder") & " " & CStr(TreeViewHyDwExplorer.SelectedNode.Text) & " " & oResManager.GetString("AndItsContents"), MsgBoxStyle.YesNo, DIALOUGEMESSAGE) = MsgBoxResult.Yes Then
+            If MsgBox(oResManager.GetString("AreYouSureYouWantToDeleteTheFolder") & " " & TreeViewHyDwExplorer.SelectedNode.Text & " " & oResManager.GetString("AndItsContents"), MsgBoxStyle.YesNo, DIALOUGEMESSAGE) = MsgBoxResult.Yes Then
                 DeleteFolderAndContents(TreeViewHyDwExplorer.SelectedNode)
                 ' The tree node is removed only after the database deletion for it and all its
                 ' subfolders has run.
@@ -584,8 +584,8 @@ Partial Public Class SymbolLibraryUI
             If mvarIsSubSystem Then
                 ' For subsystems the database file is found under SubSystemDataPath\MenuData by
                 ' the name this lookup returns, not by its path output.
-                Dim LibraryName As String = GetDatabaseNamebyLibraryName(mvarCurrentLibraryName, dataType, odbPath)
-                odbPath = oUtility.SubSystemDataPath & "\MenuData\" & LibraryName
+                Dim dbName As String = GetDatabaseNamebyLibraryName(mvarCurrentLibraryName, dataType, odbPath)
+                odbPath = oUtility.SubSystemDataPath & "\MenuData\" & dbName
             Else
                 odbPath = GetDataBasePathByLibraryName(mvarCurrentLibraryName)
             End If
