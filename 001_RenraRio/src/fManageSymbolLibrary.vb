@@ -210,10 +210,8 @@ Public Class fManageSymbolLibrary
     Private Sub ButtonDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonDelete.Click
         If ListLibraries.SelectedIndex >= 0 Then
 
-            Dim str As String = (oResManager.GetString("TheEntireContentsOfTheLibraryWillBePermanentlyDeleted") & Environment.NewLine & _
-                    oResManager.GetString("AreYouSureYouWantToDeleteTheLibrary"))
-
-            Dim result As MsgBoxResult = MsgBox(str, MsgBoxStyle.YesNo, Text)
+            Dim result As MsgBoxResult = MsgBox(oResManager.GetString("TheEntireContentsOfTheLibraryWillBePermanentlyDeleted") & Environment.NewLine & _
+                    oResManager.GetString("AreYouSureYouWantToDeleteTheLibrary"), MsgBoxStyle.YesNo, Text)
             If result = MsgBoxResult.Yes Then
                 DeleteLibrary()
                 UpdateLibraries()
